@@ -12,6 +12,10 @@ Private m_Rectangle As Rectangle
 Private m_HasRectangleChanges As Boolean
 #End Region
 
+Public Sub New(ByVal ScrollBar As CustomScrollBarBase)
+  m_ScrollBar = ScrollBar
+End Sub
+
 #Region " Eigenschaften "
 ''' <summary>
 ''' Setting the painter also points it back to this area. There is no getter, so the painter must be
@@ -131,6 +135,17 @@ Public Sub UpdatePainter()
   GetRectangle()
   m_Painter.Update()
   m_HasRectangleChanges = False
+End Sub
+
+''' <summary>
+''' Position and Length run along the bar's axis, the bar's VirtualWidth across it.
+''' </summary>
+Private Sub GetRectangle()
+  If m_ScrollBar.Orientation = System.Windows.Forms.Orientation.Vertical Then
+    m_Rectangle = New Rectangle(0, m_Position, m_ScrollBar.VirtualWidth, m_Length)
+  Else
+    m_Rectangle = New Rectangle(m_Position, 0, m_Length, m_ScrollBar.VirtualWidth)
+  End If
 End Sub
 
 Public Sub Invalidate(ByVal Rect As Rectangle)

@@ -89,6 +89,21 @@ Partial Public Class BitmapPainter
         End If
     End Sub
 
+    ''' <summary>
+    ''' Centres the bitmap, enlarged by the largest whole factor that leaves a 10 pixel margin, so
+    ''' every pixel becomes an equal square. A bitmap larger than that space is shrunk to fit.
+    ''' Without a bitmap the rectangle is empty.
+    ''' </summary>
+    Private Sub GetBitmapRect()
+        If m_Bitmap Is Nothing Then
+            m_BitmapRect = RectangleF.Empty
+        Else
+            Dim Factor As Single = Math.Min(Math.Max(Me.Width - 20, 0) / m_Bitmap.Width, Math.Max(Me.Height - 20, 0) / m_Bitmap.Height)
+            If Factor >= 1 Then Factor = CSng(Math.Floor(Factor))
+            m_BitmapRect = Rect.GetCenterRect(Me.Width, Me.Height, CInt(m_Bitmap.Width * Factor), CInt(m_Bitmap.Height * Factor))
+        End If
+    End Sub
+
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
         MyBase.OnResize(e)
         GetBitmapRect()

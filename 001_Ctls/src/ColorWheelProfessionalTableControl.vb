@@ -17,6 +17,20 @@ Partial Public Class ColorWheelProfessionalTableControl
 
     Public Event Changed()
 
+    ''' <summary>
+    ''' The hue caption sits below the background bitmap, the stretch caption left of it, rotated
+    ''' to read upwards.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.DoubleBuffer, True)
+        m_ControlRectangle = New Rectangle(20, 10, 129, 129)
+        m_BottomText = "Farbton"
+        m_LeftText = "Streckung"
+        m_BottomTextPosition = New Point(20, 141)
+        m_LeftTextPosition = New Point(2, 138)
+    End Sub
+
     Dim m_ButtonCheckedGradientEnd As AHSLColor
     Dim m_ToolStripGradientMiddle As AHSLColor
 
@@ -241,6 +255,16 @@ Partial Public Class ColorWheelProfessionalTableControl
         If m_IsMouseDown Then
             MoveMarkerToPosition(e.Location)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Inverse of GetMarkerPosition; the property setters clamp the point to the bitmap. For
+    ''' example, (84, 74) gives Hue 0.5 and StretchFactor 0.
+    ''' </summary>
+    Private Sub MoveMarkerToPosition(ByVal Position As Point)
+        Hue = (Position.X - 20) / 128
+        StretchFactor = CDec(Position.Y - 10 - 64) / 64D
+        RaiseEvent Changed()
     End Sub
 
     Private Sub RefreshMarkerPosition()

@@ -37,6 +37,54 @@ Public MustInherit Class CustomScrollBarBase
     Private m_ScrollEventType As ScrollEventType
 #End Region
 
+#Region "Konstruktor"
+    Protected Sub New(ByVal Painter As ScrollBarPainter)
+        MyBase.New()
+        ' OnResize stays out until all areas exist and the starting size is set.
+        m_InitializingSize = True
+        m_Painter = Painter
+        m_AreaButtonTop = New Area(Me)
+        m_AreaButtonBottom = New Area(Me)
+        m_AreaLargeScrollTop = New Area(Me)
+        m_AreaLargeScrollBottom = New Area(Me)
+        m_AreaButtonScroll = New Area(Me)
+        m_AreaBackground = New Area(Me)
+        ' The background comes last, as the hover search skips it anyway.
+        m_Areas = New List(Of Area)(New Area() {m_AreaButtonTop, m_AreaButtonBottom, m_AreaButtonScroll, _
+            m_AreaLargeScrollTop, m_AreaLargeScrollBottom, m_AreaBackground})
+        m_AreaButtonTop.Painter = m_Painter.AreaButtonTopPainter
+        m_AreaButtonBottom.Painter = m_Painter.AreaButtonBottomPainter
+        m_AreaLargeScrollTop.Painter = m_Painter.AreaLargeScrollTopPainter
+        m_AreaLargeScrollBottom.Painter = m_Painter.AreaLargeScrollBottomPainter
+        m_AreaButtonScroll.Painter = m_Painter.AreaButtonScrollPainter
+        m_AreaBackground.Painter = m_Painter.AreaBackgroundPainter
+
+        m_Minimum = 0
+        m_Maximum = 100
+        m_SmallChange = 1
+        m_LargeChange = 10
+        m_Value = 0
+        m_Orientation = Orientation.Vertical
+
+        m_AreaButtonTop.Length = m_Painter.ButtonTopLength
+        m_AreaButtonBottom.Length = m_Painter.ButtonBottomLength
+        ' The top large-scroll area always starts right after the top button.
+        m_AreaLargeScrollTop.Position = m_AreaButtonTop.Endposition
+        m_MinMinimumSize = New Size(m_Painter.MinVirtualWidth, m_Painter.ButtonTopLength + m_Painter.ButtonBottomLength + m_Painter.MinButtonScrollLength)
+        MinimumSize = m_MinMinimumSize
+
+        m_ScrollTimer = New Timer
+        m_ScrollTimer.Interval = 50
+        m_LargeScrollTimer = New Timer
+        m_LargeScrollTimer.Interval = 100
+
+        SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.DoubleBuffer, True)
+        Size = New Size(m_Painter.MinVirtualWidth, 100)
+        m_InitializingSize = False
+        OnResize(EventArgs.Empty)
+    End Sub
+#End Region
+
 #Region "Eigenschaften"
     ''' <summary>
     ''' Orientierung der ScrollBar.

@@ -41,7 +41,7 @@ Public Class FormsManager
                 m_Def.Txt_DieseDatei = "Diese " & m_Def.DocumentName
                 m_Def.Txt_eineDatei = "eine " & m_Def.DocumentName
                 m_Def.Txt_sie = "sie"
-            Case Geschlechter.Sachlich
+            Case Geschlechter.saechlich
                 m_Def.Txt_diegeoeffneteDatei = "das geöffnete " & m_Def.DocumentName
                 m_Def.Txt_DieseDatei = "Dieses " & m_Def.DocumentName
                 m_Def.Txt_eineDatei = "ein " & m_Def.DocumentName

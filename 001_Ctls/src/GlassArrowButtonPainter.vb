@@ -30,6 +30,31 @@ Public Class GlassArrowButtonPainter
         Return Rect
     End Function
 
+    ''' <summary>
+    ''' A triangle in the middle of the button, pointing up (left) on the top button and down
+    ''' (right) on the bottom one. Its brush runs from the symbol white in the centre to the active
+    ''' colour at the corners. At least 2 pixels wide, so the brush never gets an empty path.
+    ''' </summary>
+    Public Overrides Sub GetSymbol()
+        Dim CX As Single = m_ButtonRect.X + m_ButtonRect.Width / 2.0F
+        Dim CY As Single = m_ButtonRect.Y + m_ButtonRect.Height / 2.0F
+        Dim Half As Single = Math.Max(Math.Min(m_ButtonRect.Width, m_ButtonRect.Height) / 4.0F, 2.0F)
+        ' Tip first, then the two ends of the base.
+        Dim Tip As Single = -Half / 2
+        If Not m_IsTopOrLeft Then Tip = Half / 2
+        Dim Points() As PointF
+        If Area.Orientation = Orientation.Vertical Then
+            Points = New PointF() {New PointF(CX, CY + Tip), New PointF(CX + Half, CY - Tip), New PointF(CX - Half, CY - Tip)}
+        Else
+            Points = New PointF() {New PointF(CX + Tip, CY), New PointF(CX - Tip, CY + Half), New PointF(CX - Tip, CY - Half)}
+        End If
+        m_ArrowPath = New GraphicsPath
+        m_ArrowPath.AddPolygon(Points)
+        m_ArrowBrush = New PathGradientBrush(m_ArrowPath)
+        m_ArrowBrush.CenterColor = m_SymbolWhite
+        m_ArrowBrush.SurroundColors = New Color() {m_ActiveColor}
+    End Sub
+
     Public Overrides Sub PaintSymbol(ByVal e As System.Windows.Forms.PaintEventArgs)
         Dim Gr As Graphics = e.Graphics
 

@@ -155,6 +155,39 @@ Partial Public MustInherit Class GlassButtonPainter
     End Sub
 
     ''' <summary>
+    ''' Lays out the button inside GetButtonRectangle: a ring of corner and edge gradients
+    ''' EdgeWidth pixels wide inside the border, the colour rectangle within it, and the highlight
+    ''' over the colour rectangle's upper half. The gray path is the lower half of the button.
+    ''' </summary>
+    Private Sub OnRectangleChanged()
+        Const EdgeWidth As Integer = 3
+        m_ButtonRect = GetButtonRectangle()
+        Dim R As Rectangle = m_ButtonRect
+        m_ButtonPath = SharedFunctions.GetRoundPath(R.X, R.Y, R.Width, R.Height, 2)
+        m_GrayPath = SharedFunctions.GetRoundPath(R.X, R.Y + R.Height \ 2, R.Width, R.Height - R.Height \ 2, 2)
+
+        Dim InnerWidth As Integer = Math.Max(R.Width - 1 - 2 * EdgeWidth, 0)
+        Dim InnerHeight As Integer = Math.Max(R.Height - 1 - 2 * EdgeWidth, 0)
+        Dim Left As Integer = R.X + 1
+        Dim Top As Integer = R.Y + 1
+        Dim Right As Integer = Left + EdgeWidth + InnerWidth
+        Dim Bottom As Integer = Top + EdgeWidth + InnerHeight
+
+        m_RectLT = New Rectangle(Left, Top, EdgeWidth, EdgeWidth)
+        m_RectRT = New Rectangle(Right, Top, EdgeWidth, EdgeWidth)
+        m_RectLB = New Rectangle(Left, Bottom, EdgeWidth, EdgeWidth)
+        m_RectRB = New Rectangle(Right, Bottom, EdgeWidth, EdgeWidth)
+        m_RectT = New Rectangle(Left + EdgeWidth, Top, InnerWidth, EdgeWidth)
+        m_RectB = New Rectangle(Left + EdgeWidth, Bottom, InnerWidth, EdgeWidth)
+        m_RectL = New Rectangle(Left, Top + EdgeWidth, EdgeWidth, InnerHeight)
+        m_RectR = New Rectangle(Right, Top + EdgeWidth, EdgeWidth, InnerHeight)
+        m_ColorRect = New Rectangle(Left + EdgeWidth, Top + EdgeWidth, InnerWidth, InnerHeight)
+        m_HighlightRect = New Rectangle(m_ColorRect.X, m_ColorRect.Y, m_ColorRect.Width, m_ColorRect.Height \ 2)
+
+        GetAllBrushes()
+    End Sub
+
+    ''' <summary>
     ''' Each channel moves a quarter of the way from white towards the active colour, scaled by
     ''' alpha. For example, R = 55 at alpha 255 gives 205, and alpha 0 gives white. The result is
     ''' always opaque.

@@ -78,6 +78,28 @@ Partial Public Class GlassScrollBarBackgroundPainter
     End Sub
 
     ''' <summary>
+    ''' Splits the track across the bar into two halves, in the area's own coordinates: the left
+    ''' (top) half fades from m_LeftGradientStartColor to the back colour, the right (bottom) half
+    ''' from the back colour to m_RightGradientEndColor. The brushes are at least 1 pixel deep.
+    ''' </summary>
+    Private Sub GetRectangleBrushes()
+        Dim Rect As Rectangle = Area.Rectangle
+        If Area.Orientation = Orientation.Vertical Then
+            Dim Half As Integer = Rect.Width \ 2
+            m_LeftRect = New Rectangle(1, 0, Half, Rect.Height)
+            m_RightRect = New Rectangle(1 + Half, 0, Math.Max(Rect.Width - 1 - Half, 0), Rect.Height)
+            m_LeftgradientBrush = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, Math.Max(Half + 1, 2), 1), m_LeftGradientStartColor, m_ActiveBackColor, Drawing2D.LinearGradientMode.Horizontal)
+            m_RightgradientBrush = New Drawing2D.LinearGradientBrush(New Rectangle(Half, 0, Math.Max(m_RightRect.Width + 1, 2), 1), m_ActiveBackColor, m_RightGradientEndColor, Drawing2D.LinearGradientMode.Horizontal)
+        Else
+            Dim Half As Integer = Rect.Height \ 2
+            m_LeftRect = New Rectangle(0, 1, Rect.Width, Half)
+            m_RightRect = New Rectangle(0, 1 + Half, Rect.Width, Math.Max(Rect.Height - 1 - Half, 0))
+            m_LeftgradientBrush = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, 1, Math.Max(Half + 1, 2)), m_LeftGradientStartColor, m_ActiveBackColor, Drawing2D.LinearGradientMode.Vertical)
+            m_RightgradientBrush = New Drawing2D.LinearGradientBrush(New Rectangle(0, Half, 1, Math.Max(m_RightRect.Height + 1, 2)), m_ActiveBackColor, m_RightGradientEndColor, Drawing2D.LinearGradientMode.Vertical)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' This uses the unlightened back colour, so a theme change while hovered drops the hover tint
     ''' until the next enter.
     ''' </summary>

@@ -172,6 +172,32 @@ Partial Public Class GlassScrollButtonPainter
         Return tmp2
     End Function
 
+    ''' <summary>
+    ''' The white layer covers the button inside its border. m_BrushRect is one grip line, 8 pixels
+    ''' across the bar, placed so that the three line pairs centre on the button; the colour lines
+    ''' are a darker shade of the active colour, the shadow lines the symbol white.
+    ''' </summary>
+    Public Overrides Sub GetSymbol()
+        m_FullRect = New Rectangle(m_ButtonRect.X + 1, m_ButtonRect.Y + 1, Math.Max(m_ButtonRect.Width - 1, 0), Math.Max(m_ButtonRect.Height - 1, 0))
+        Dim CX As Integer = m_ButtonRect.X + m_ButtonRect.Width \ 2
+        Dim CY As Integer = m_ButtonRect.Y + m_ButtonRect.Height \ 2
+        Dim Mode As Drawing2D.LinearGradientMode
+        If Area.Orientation = Windows.Forms.Orientation.Vertical Then
+            m_BrushRect = New Rectangle(CX - 4, CY - 6, 8, 1)
+            Mode = Drawing2D.LinearGradientMode.Horizontal
+        Else
+            m_BrushRect = New Rectangle(CX - 6, CY - 4, 1, 8)
+            Mode = Drawing2D.LinearGradientMode.Vertical
+        End If
+        Dim DarkColor As New HSLColor(m_ActiveColor)
+        DarkColor.Lightness -= 0.3
+        Dim GripColor As Color = Color.FromArgb(m_ActiveColor.A, DarkColor.ToRGB)
+        Dim BrushRect As New Rectangle(m_BrushRect.X, m_BrushRect.Y, Math.Max(m_BrushRect.Width, 8), Math.Max(m_BrushRect.Height, 8))
+        m_ColorBrush = New Drawing2D.LinearGradientBrush(BrushRect, GripColor, Color.FromArgb(m_ActiveColor.A \ 2, GripColor), Mode)
+        m_ShadowBrush = New Drawing2D.LinearGradientBrush(BrushRect, m_SymbolWhite, Color.FromArgb(128, m_SymbolWhite), Mode)
+        m_CanNotDraw = False
+    End Sub
+
     Public Overrides Sub PaintSymbol(ByVal e As System.Windows.Forms.PaintEventArgs)
         If m_CanNotDraw Then Return
 

@@ -56,18 +56,17 @@ Public Class BitmapImage
 
         ' img keeps transparency and supplies the alpha tests and the 32-bit data. img2 is drawn
         ' over GifBackColor and supplies the palette colours, so semi-transparent edges blend into
-        ' that colour.
+        ' that colour. DIB rows are stored bottom-up, so both are drawn upside down (the three
+        ' points are where the picture's top-left, top-right and bottom-left corners land); flipping
+        ' afterwards with RotateFlip is ignored by Mono's libgdiplus once a Graphics was made.
         Using img As New Bitmap(Width, Width, Drawing.Imaging.PixelFormat.Format32bppArgb)
             'Basis Zeichnen
             If BaseImage IsNot Nothing Then
                 Using g As Graphics = Graphics.FromImage(img)
                     g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
-                    g.DrawImage(BaseImage, New Rectangle(0, 0, Width, Width), 0, 0, BaseImage.Width, BaseImage.Height, GraphicsUnit.Pixel)
+                    g.DrawImage(BaseImage, New Point() {New Point(0, Width), New Point(Width, Width), New Point(0, 0)}, New Rectangle(0, 0, BaseImage.Width, BaseImage.Height), GraphicsUnit.Pixel)
                 End Using
             End If
-
-            ' DIB rows are stored bottom-up, so the picture is flipped before its rows are copied.
-            img.RotateFlip(RotateFlipType.RotateNoneFlipY)
 
             Dim bmpData As System.Drawing.Imaging.BitmapData = img.LockBits(New Rectangle(0, 0, Width, Width), Drawing.Imaging.ImageLockMode.ReadOnly, Drawing.Imaging.PixelFormat.Format32bppArgb)
             Dim scan0 As IntPtr = bmpData.Scan0
@@ -84,11 +83,9 @@ Public Class BitmapImage
                     Using g As Graphics = Graphics.FromImage(img2)
                         g.Clear(GifBackColor)
                         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
-                        g.DrawImage(BaseImage, New Rectangle(0, 0, Width, Width), 0, 0, BaseImage.Width, BaseImage.Height, GraphicsUnit.Pixel)
+                        g.DrawImage(BaseImage, New Point() {New Point(0, Width), New Point(Width, Width), New Point(0, 0)}, New Rectangle(0, 0, BaseImage.Width, BaseImage.Height), GraphicsUnit.Pixel)
                     End Using
                 End If
-
-                img2.RotateFlip(RotateFlipType.RotateNoneFlipY)
 
                 Dim outBmpData As System.Drawing.Imaging.BitmapData = img2.LockBits(New Rectangle(0, 0, Width, Width), Drawing.Imaging.ImageLockMode.ReadOnly, Drawing.Imaging.PixelFormat.Format32bppArgb)
                 Dim outScan0 As IntPtr = outBmpData.Scan0

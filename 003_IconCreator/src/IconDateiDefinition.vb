@@ -17,7 +17,7 @@ Public Class IconDateiDefinition
     ''' </summary>
     Private m_Extension As String = ".ico"
     Private m_PersonalFolderName As String = "Icons"
-    Private m_Geschlecht As Geschlechter = Geschlechter.Das
+    Private m_Geschlecht As Geschlechter = Geschlechter.saechlich
 
     ''' <summary>
     ''' Builds a new IconDatei on every call; nothing is cached or shared between calls.

@@ -428,6 +428,19 @@ Partial Public Class IconListControl
         End If
     End Sub
 
+    ''' <summary>
+    ''' The row band (m_ItemWidth wide) fades from the renderer's ToolStripGradientBegin to its
+    ''' middle colour, the strip beside it from the middle colour to ToolStripGradientEnd. The
+    ''' brushes are at least 1 pixel wide, so an empty control still gets valid brushes.
+    ''' </summary>
+    Private Sub GetBackgroundBrushes()
+        Dim BandWidth As Integer = Math.Max(m_ItemWidth, 0)
+        m_LeftGradientRect = New RectangleF(0, 0, BandWidth, Me.Height)
+        m_RightGradientRect = New RectangleF(BandWidth, 0, Math.Max(Me.Width - BandWidth, 0), Me.Height)
+        m_LeftGradientBrush = New LinearGradientBrush(New RectangleF(0, 0, Math.Max(BandWidth, 1), 1), m_Renderer.ColorTable.ToolStripGradientBegin, m_Renderer.ColorTable.ToolStripGradientMiddle, LinearGradientMode.Horizontal)
+        m_RightGradientBrush = New LinearGradientBrush(New RectangleF(BandWidth, 0, Math.Max(m_RightGradientRect.Width, 1), 1), m_Renderer.ColorTable.ToolStripGradientMiddle, m_Renderer.ColorTable.ToolStripGradientEnd, LinearGradientMode.Horizontal)
+    End Sub
+
     Private Sub m_ScrollBar_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ScrollBar.VisibleChanged
         If m_ScrollBar.Visible Then
             ' The row width follows the scrollbar's visibility, matching OnItemsChanged.

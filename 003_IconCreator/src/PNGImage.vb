@@ -23,7 +23,7 @@ Public Class PNGImage
 
         Dim OS As System.IO.MemoryStream = New IO.MemoryStream
         MyBase.m_BMP.Save(OS, Imaging.ImageFormat.Png)
-        m_OriginalImageData = OS.GetBuffer
+        m_OriginalImageData = OS.ToArray
         ' The directory colour count is 16 only for 4-bit images and 0 for every other depth.
         Dim BPP As Integer = 0
         If BitsPerPixel = 4 Then BPP = 16

@@ -1,0 +1,62 @@
+Imports System.IO
+Imports Microsoft.Win32
+
+''' <summary>
+''' The file-type registration: DateiTypRegistrierer on its own (J16) and started by IconCreator
+''' (J14). Both write Mono's file-backed ClassesRoot; the registrar then waits in its message box,
+''' so each test ends it once the keys are read.
+''' </summary>
+Public Class RegistrarJobs
+    Private Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
+
+    Private Shared Function DefaultValue(ByVal Key As String) As Object
+        Using K As RegistryKey = Registry.ClassesRoot.OpenSubKey(Key)
+            Return If(K Is Nothing, Nothing, K.GetValue(""))
+        End Using
+    End Function
+
+    Private Shared Sub DeleteKeys(ByVal ParamArray Keys() As String)
+        For Each Key As String In Keys
+            Registry.ClassesRoot.DeleteSubKeyTree(Key, False)
+        Next
+    End Sub
+
+    Private Shared Sub EndRegistrars()
+        Process.Start(New ProcessStartInfo("pkill", "-f DateiTypRegistrierer.exe") With {.UseShellExecute = False}).WaitForExit()
+    End Sub
+
+    Private Shared Sub StartRegistrar(ByVal Arguments As String)
+        Process.Start(New ProcessStartInfo(Path.Combine(Folder, "DateiTypRegistrierer.exe"), Arguments) With {.UseShellExecute = False})
+    End Sub
+
+    <Fact> Public Sub J14_RegisterFileTypeHandsTheRegistrarTheProgramsSettings()
+        DeleteKeys("IconCreator", ".ico")
+        Try
+            Manager.RegisterFileType(Folder)
+            Assert.True(WaitFor(Function() DefaultValue(".ico") IsNot Nothing, 20))
+            Assert.Equal("IconCreator Icon", DefaultValue("IconCreator"))
+            Assert.Equal(Application.StartupPath & "\" & Path.GetFileName(Application.ExecutablePath) & " %1 /open/", DefaultValue("IconCreator\shell\open\command"))
+            Assert.Equal("IconCreator", DefaultValue(".ico"))
+        Finally
+            EndRegistrars()
+        End Try
+    End Sub
+
+    <Fact> Public Sub J16_TheRegistrarWritesItsSevenSettingsAndNothingForAWrongCount()
+        Dim Name As String = "IcTest" & Guid.NewGuid.ToString("N")
+        Try
+            StartRegistrar("/*/" & Folder & " /*/" & Name & " /*/Titel /*/Dokument /*/prog.exe /*/ /*/." & Name)
+            Assert.True(WaitFor(Function() DefaultValue("." & Name) IsNot Nothing, 20))
+            Assert.Equal("Titel Dokument", DefaultValue(Name))
+            Assert.Equal(Folder & "\prog.exe %1 /open/", DefaultValue(Name & "\shell\open\command"))
+            Assert.Null(DefaultValue(Name & "\DefaultIcon"))
+            Assert.Equal(Name, DefaultValue("." & Name))
+            StartRegistrar("/*/" & Folder & " /*/" & Name & "x /*/Titel")
+            StartRegistrar("")
+            Assert.False(WaitFor(Function() DefaultValue(Name & "x") IsNot Nothing, 5))
+        Finally
+            EndRegistrars()
+            DeleteKeys(Name, "." & Name)
+        End Try
+    End Sub
+End Class
