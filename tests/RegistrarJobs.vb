@@ -21,8 +21,19 @@ Public Class RegistrarJobs
         Next
     End Sub
 
+    ''' <summary>
+    ''' Ends the registrars that the test started, the children of this process: their parent id is
+    ''' the second field after the name in /proc/&lt;id&gt;/stat.
+    ''' </summary>
     Private Shared Sub EndRegistrars()
-        Process.Start(New ProcessStartInfo("pkill", "-f DateiTypRegistrierer.exe") With {.UseShellExecute = False}).WaitForExit()
+        Dim Own As String = Process.GetCurrentProcess().Id.ToString()
+        For Each P As Process In Process.GetProcesses()
+            Try
+                Dim Stat As String = File.ReadAllText("/proc/" & P.Id & "/stat")
+                If Stat.Substring(Stat.LastIndexOf(")") + 2).Split(" "c)(1) = Own Then P.Kill()
+            Catch ex As Exception
+            End Try
+        Next
     End Sub
 
     Private Shared Sub StartRegistrar(ByVal Arguments As String)

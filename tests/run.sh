@@ -15,10 +15,12 @@ if [ -z "${DISPLAY:-}" ]; then
 fi
 runner=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3" -path '*net48*' -name xunit.console.exe | head -n 1)
 log=$(mktemp)
-timeout 1200 mono "$runner" tests/bin/Debug/net48/Tests.dll | tee "$log"
+# The runner gets a fresh home: Mono's file dialog opens in the folder kept there, else in ~/Desktop.
+home=$(mktemp -d) && mkdir "$home/Desktop"
+HOME="$home" timeout 1200 mono "$runner" tests/bin/Debug/net48/Tests.dll | tee "$log"
 code=${PIPESTATUS[0]}
 # The summary once more as "N passed, N failed".
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$log" |
   awk '{print $1-$2-$3-$4 " passed, " $2+$3 " failed"}'
-rm -f "$log"
+rm -rf "$log" "$home"
 exit "$code"
