@@ -59,12 +59,13 @@ Public Class BitmapImage
         ' that colour. DIB rows are stored bottom-up, so both are drawn upside down (the three
         ' points are where the picture's top-left, top-right and bottom-left corners land); flipping
         ' afterwards with RotateFlip is ignored by Mono's libgdiplus once a Graphics was made.
+        Dim UpsideDown() As Point = {New Point(0, Width), New Point(Width, Width), New Point(0, 0)}
         Using img As New Bitmap(Width, Width, Drawing.Imaging.PixelFormat.Format32bppArgb)
             'Basis Zeichnen
             If BaseImage IsNot Nothing Then
                 Using g As Graphics = Graphics.FromImage(img)
                     g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
-                    g.DrawImage(BaseImage, New Point() {New Point(0, Width), New Point(Width, Width), New Point(0, 0)}, New Rectangle(0, 0, BaseImage.Width, BaseImage.Height), GraphicsUnit.Pixel)
+                    g.DrawImage(BaseImage, UpsideDown, New Rectangle(0, 0, BaseImage.Width, BaseImage.Height), GraphicsUnit.Pixel)
                 End Using
             End If
 
@@ -83,7 +84,7 @@ Public Class BitmapImage
                     Using g As Graphics = Graphics.FromImage(img2)
                         g.Clear(GifBackColor)
                         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
-                        g.DrawImage(BaseImage, New Point() {New Point(0, Width), New Point(Width, Width), New Point(0, 0)}, New Rectangle(0, 0, BaseImage.Width, BaseImage.Height), GraphicsUnit.Pixel)
+                        g.DrawImage(BaseImage, UpsideDown, New Rectangle(0, 0, BaseImage.Width, BaseImage.Height), GraphicsUnit.Pixel)
                     End Using
                 End If
 
