@@ -15,6 +15,13 @@ Public Class RegistrarJobs
         End Using
     End Function
 
+    ''' <summary>
+    ''' Mono writes each key's values to its file a moment after SetValue, key by key in no fixed order.
+    ''' </summary>
+    Private Shared Function Written(ByVal ParamArray Keys() As String) As Boolean
+        Return WaitFor(Function() Keys.All(Function(K) DefaultValue(K) IsNot Nothing), 20)
+    End Function
+
     Private Shared Sub DeleteKeys(ByVal ParamArray Keys() As String)
         For Each Key As String In Keys
             Registry.ClassesRoot.DeleteSubKeyTree(Key, False)
@@ -44,7 +51,7 @@ Public Class RegistrarJobs
         DeleteKeys("IconCreator", ".ico")
         Try
             Manager.RegisterFileType(Folder)
-            Assert.True(WaitFor(Function() DefaultValue(".ico") IsNot Nothing, 20))
+            Assert.True(Written(".ico", "IconCreator", "IconCreator\shell\open\command"))
             Assert.Equal("IconCreator Icon", DefaultValue("IconCreator"))
             Assert.Equal(Application.StartupPath & "\" & Path.GetFileName(Application.ExecutablePath) & " %1 /open/", DefaultValue("IconCreator\shell\open\command"))
             Assert.Equal("IconCreator", DefaultValue(".ico"))
@@ -57,7 +64,7 @@ Public Class RegistrarJobs
         Dim Name As String = "IcTest" & Guid.NewGuid.ToString("N")
         Try
             StartRegistrar("/*/" & Folder & " /*/" & Name & " /*/Titel /*/Dokument /*/prog.exe /*/ /*/." & Name)
-            Assert.True(WaitFor(Function() DefaultValue("." & Name) IsNot Nothing, 20))
+            Assert.True(Written("." & Name, Name, Name & "\shell\open\command"))
             Assert.Equal("Titel Dokument", DefaultValue(Name))
             Assert.Equal(Folder & "\prog.exe %1 /open/", DefaultValue(Name & "\shell\open\command"))
             Assert.Null(DefaultValue(Name & "\DefaultIcon"))

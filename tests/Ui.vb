@@ -74,11 +74,12 @@ Friend Module Ui
     End Function
 
     ''' <summary>
-    ''' FormsManager acts on the window that was activated last.
+    ''' FormsManager acts on the window that its Form_Activated saw last (m_ActiveForm).
     ''' </summary>
     Friend Sub Activate(ByVal Frm As Form)
         Frm.Activate()
-        Assert.True(WaitFor(Function() Manager.OpenForms.Count > 0 AndAlso Manager.OpenForms(0) Is Frm), "not activated: " & Frm.Text)
+        Dim Active As FieldInfo = GetType(Ctls.FormsManager).GetField("m_ActiveForm", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Assert.True(WaitFor(Function() Active.GetValue(Manager) Is Frm), "not activated: " & Frm.Text)
     End Sub
 
     Friend Function FileOf(ByVal Frm As Form) As IconCreator.IconDatei
