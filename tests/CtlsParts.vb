@@ -71,6 +71,12 @@ Public Class CtlsParts
         Assert.Equal("Lime", CType(List.Items.SelectedItem, ImageTextItem).Text)
         Raise(List, "OnKeyDown", New KeyEventArgs(Keys.Down))
         Assert.Equal(2, List.Items.SelectedIndex)
+        ' Rows follow a change of width alone.
+        List.Width = 300
+        Click(List, 250, 20)
+        Assert.Equal(0, List.Items.SelectedIndex)
+        List.Items.AddRange({"Black"}.Select(Function(T) New ImageTextItem(Nothing, T)))
+        Assert.Same(List.Items.Last, List.Items.SelectedItem)
         Host.Close()
     End Sub
 

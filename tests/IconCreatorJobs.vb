@@ -20,7 +20,21 @@ Public Class IconCreatorJobs
         Dim Number As Integer = CInt(Frm.Text.Substring("IconCreator - Icon".Length))
         Frm.NeuToolStripMenuItem.PerformClick()
         Assert.Contains(Manager.OpenForms, Function(F) F.Text = "IconCreator - Icon" & (Number + 1))
+        ' A document that cannot be made opens no window.
+        Dim Failing As New Ctls.FormsManager(New FailingDefinition)
+        Dim Before As Integer = Application.OpenForms.Count
+        Answer("IconCreator|OK")
+        Failing.Create_New()
+        Assert.Empty(Failing.OpenForms)
+        Assert.Equal(Before, Application.OpenForms.Count)
     End Sub
+
+    Private Class FailingDefinition
+        Inherits IconDateiDefinition
+        Public Overrides Function CreateFile(ByVal FileName As String) As Ctls.Datei
+            Throw New IOException("Datenträger voll")
+        End Function
+    End Class
 
     <Fact> Public Sub J03_OeffnenReplacesTheEmptyWindowAndOffersAReadOnlyCopy()
         Dim Empty As frm_IconCreator = StartWindow()
@@ -35,6 +49,12 @@ Public Class IconCreatorJobs
         Opened.ÖffnenToolStripMenuItem.PerformClick()
         Assert.Contains(Opened, Manager.OpenForms)
         Assert.Contains(Manager.OpenForms, Function(F) F.Text = "IconCreator - t (schreibgeschützt)")
+        ' The same dialog opens a file again after a Cancel in its question.
+        Dim Dialog As New Ctls.OeffnenDialog(New IconDateiDefinition, New List(Of Ctls.Datei) From {FileOf(Opened)})
+        Answer("IconCreator Icon öffnen|Open|" & Ico, "IconCreator|Cancel")
+        Assert.False(Dialog.ShowDialog_Erfolgreich)
+        Answer("IconCreator Icon öffnen|Open|" & DataFile("t.ico"))
+        Assert.True(Dialog.ShowDialog_Erfolgreich)
     End Sub
 
     <Fact> Public Sub J04_SpeichernWritesAnIcoThatReopensWithTheSameImages()
@@ -161,6 +181,10 @@ Public Class IconCreatorJobs
         End Using
         Dim Bar As Ctls.GlassScrollBar = List.Controls.OfType(Of Ctls.GlassScrollBar).Single
         Assert.False(Bar.Visible)
+        ' Rows follow a change of width alone.
+        Frm.Panel1.Width += 100
+        Click(List, List.Width - 20, 56 + 20)
+        Assert.Equal("48 x 48 - XP Farben", Frm.ToolStripStatusLabel1.Text)
         Answer("Auto-Icon erstellen|Open|" & DataFile("pic.png"))
         Frm.AutoIconNeuToolStripMenuItem.PerformClick()
         Assert.True(Bar.Visible)

@@ -80,6 +80,9 @@ Public Class IconCreatorRules
         List.SelectedIndex = 5
         Assert.Null(List.SelectedItem)
         Assert.Equal({4, 2}, {Changes, Selections})
+        ' A sequence that makes new images on each pass: the selection is one of the added images.
+        List.AddRange({64}.Select(Function(S) IconImage.Create(New IconImageFormat(S, S, 32, False), Images(0).Bitmap)))
+        Assert.Same(List(0), List.SelectedItem)
     End Sub
 
     <Fact> Public Sub DateiNoticesChangesAgainstItsSnapshot()

@@ -53,7 +53,7 @@ Public Class RegistrarJobs
             Manager.RegisterFileType(Folder)
             Assert.True(Written(".ico", "IconCreator", "IconCreator\shell\open\command"))
             Assert.Equal("IconCreator Icon", DefaultValue("IconCreator"))
-            Assert.Equal(Application.StartupPath & "\" & Path.GetFileName(Application.ExecutablePath) & " %1 /open/", DefaultValue("IconCreator\shell\open\command"))
+            Assert.Equal("""" & Application.StartupPath & "\" & Path.GetFileName(Application.ExecutablePath) & """ ""%1"" /open/", DefaultValue("IconCreator\shell\open\command"))
             Assert.Equal("IconCreator", DefaultValue(".ico"))
         Finally
             EndRegistrars()
@@ -62,11 +62,13 @@ Public Class RegistrarJobs
 
     <Fact> Public Sub J16_TheRegistrarWritesItsSevenSettingsAndNothingForAWrongCount()
         Dim Name As String = "IcTest" & Guid.NewGuid.ToString("N")
+        ' A program folder with a space stays one argument.
+        Dim Dir As String = Path.Combine(Folder, "Mein Ordner")
         Try
-            StartRegistrar("/*/" & Folder & " /*/" & Name & " /*/Titel /*/Dokument /*/prog.exe /*/ /*/." & Name)
+            StartRegistrar("/*/" & Dir & " /*/" & Name & " /*/Titel /*/Dokument /*/prog.exe /*/ /*/." & Name)
             Assert.True(Written("." & Name, Name, Name & "\shell\open\command"))
             Assert.Equal("Titel Dokument", DefaultValue(Name))
-            Assert.Equal(Folder & "\prog.exe %1 /open/", DefaultValue(Name & "\shell\open\command"))
+            Assert.Equal("""" & Dir & "\prog.exe"" ""%1"" /open/", DefaultValue(Name & "\shell\open\command"))
             Assert.Null(DefaultValue(Name & "\DefaultIcon"))
             Assert.Equal(Name, DefaultValue("." & Name))
             StartRegistrar("/*/" & Folder & " /*/" & Name & "x /*/Titel")

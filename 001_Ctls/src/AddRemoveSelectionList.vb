@@ -60,7 +60,7 @@ Public MustInherit Class AddRemoveSelectionList(Of T)
   Public Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of T))
     Dim T2 As New List(Of T)
     T2.AddRange(collection)
-    MyBase.AddRange(collection)
+    MyBase.AddRange(T2)
     ' The first item of the collection is selected. An empty collection keeps the selection and
     ' raises nothing.
     If T2.Count > 0 Then
@@ -82,9 +82,9 @@ Public MustInherit Class AddRemoveSelectionList(Of T)
   End Sub
 
   Public Sub InsertRange(ByVal index As Integer, ByVal collection As System.Collections.Generic.IEnumerable(Of T))
-    MyBase.InsertRange(index, collection)
     Dim T2 As New List(Of T)
     T2.AddRange(collection)
+    MyBase.InsertRange(index, T2)
     If T2.Count > 0 Then
       m_SelectedItem = T2(0)
       RaiseEvent Changed()

@@ -75,6 +75,7 @@ Partial Public Class ColorWheelProfessionalTableControl
             End If
             m_Table = Value
             GetColors_First()
+            If m_BackBitmap IsNot Nothing Then m_BackBitmap.Dispose()
             m_BackBitmap = Nothing
             Invalidate()
         End Set

@@ -285,6 +285,10 @@ Public Class FormsManager
     Public Sub Create_New()
         Dim newForm As Form = m_Def.CreateForm
         Dim newFile As Datei = CreateNewDatei("", False)
+        If newFile Is Nothing Then
+            newForm.Dispose()
+            Return
+        End If
         AddToOpenForms(newForm, newFile)
         newForm.Show()
     End Sub

@@ -270,6 +270,7 @@ Partial Public MustInherit Class GlassButtonPainter
         ClPath.CloseAllFigures()
 
         Brush = New PathGradientBrush(ClPath)
+        ClPath.Dispose()
 
         ' AddRectangle orders the points top-left, top-right, bottom-right, bottom-left, and these
         ' colours follow that order. Each centre sits on the corner facing the button's middle,

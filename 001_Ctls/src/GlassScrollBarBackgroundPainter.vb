@@ -131,6 +131,8 @@ Partial Public Class GlassScrollBarBackgroundPainter
         ActiveHSLColor.Lightness -= 0.02
         m_RightGradientEndColor = ActiveHSLColor.ToRGB()
 
+        If m_LeftPen IsNot Nothing Then m_LeftPen.Dispose()
+        If m_BottomPen IsNot Nothing Then m_BottomPen.Dispose()
         m_LeftPen = New Pen(LessHSLColor)
         m_BottomPen = New Pen(m_RightGradientEndColor)
     End Sub

@@ -35,6 +35,7 @@ Public Class ImageTextItem
         If m_Image IsNot Nothing Then
             G.DrawImage(m_Image, New System.Drawing.Rectangle(0, 0, 48, 48))
         End If
+        G.Dispose()
         Return B
     End Function
 End Class

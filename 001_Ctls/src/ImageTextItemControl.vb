@@ -29,12 +29,12 @@ Public Class ImageTextPaintItem
             ' which leaves a one pixel gap on each side.
             G.DrawImage(m_Image, New Point(Me.Rectangle.X + 4, Me.Rectangle.Y + 4))
             G.DrawRectangle(Me.Control.Renderer.MenuItemBorderPen, New System.Drawing.Rectangle(Me.Rectangle.X + 2, Me.Rectangle.Y + 2, 51, 51))
-            ' Text starts at x = 60 and gets the row width minus 64, which leaves a 4 px right
-            ' margin. This assumes Rectangle.X is 0, as the list lays rows out.
+            ' Text starts 60 px into the row and gets the row width minus 64, which leaves a 4 px
+            ' right margin.
             Dim TextWidth As Integer = Me.Rectangle.Width - 64
             If TextWidth > 0 Then
                 Dim TextFlags As TextFormatFlags = TextFormatFlags.VerticalCenter Or TextFormatFlags.WordEllipsis
-                TextRenderer.DrawText(e.Graphics, m_Text, Me.Control.Font, New System.Drawing.Rectangle(60, Me.Rectangle.Top + 2, TextWidth, Me.Rectangle.Height - 4), System.Drawing.SystemColors.ControlText, TextFlags)
+                TextRenderer.DrawText(e.Graphics, m_Text, Me.Control.Font, New System.Drawing.Rectangle(Me.Rectangle.X + 60, Me.Rectangle.Top + 2, TextWidth, Me.Rectangle.Height - 4), System.Drawing.SystemColors.ControlText, TextFlags)
             End If
         End If
     End Sub

@@ -27,6 +27,7 @@ Partial Public MustInherit Class ListPaintControlBase
     ''' view.
     ''' </summary>
     Private m_Height As Integer = 0
+    Private m_Width As Integer = 0
     ''' <summary>
     ''' 56 = 4 px margin + 48 px thumbnail + 4 px margin.
     ''' </summary>
@@ -299,8 +300,9 @@ Partial Public MustInherit Class ListPaintControlBase
     End Sub
 
     Private Sub ChangeHeight(ByVal NewHeight As Integer)
-        If m_Height <> NewHeight Then
+        If m_Height <> NewHeight OrElse m_Width <> Me.Width Then
             m_Height = NewHeight
+            m_Width = Me.Width
             ' Two pixels shorter than the control, which leaves the 1 px border at the top and
             ' bottom.
             m_ScrollBar.Height = m_Height - 2
@@ -341,7 +343,7 @@ Partial Public MustInherit Class ListPaintControlBase
         If m_ScrollBar.Visible = True Then
             ' One wheel notch (Delta 120) moves 120 px. Turning towards the user gives a negative
             ' Delta, which scrolls down.
-            Dim NewValue As Integer = Math.Max(m_ScrollBar.Minimum, Math.Min(m_ScrollBar.Maximum - Me.Height, m_ScrollBar.Value - e.Delta))
+            Dim NewValue As Integer = Math.Max(m_ScrollBar.Minimum, Math.Min(m_ScrollBar.Maximum + 1 - Me.Height, m_ScrollBar.Value - e.Delta))
             m_ScrollBar.Value = NewValue
         End If
     End Sub

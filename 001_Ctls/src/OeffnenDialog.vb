@@ -43,6 +43,7 @@ Public Class OeffnenDialog
     Public Function ShowDialog_Erfolgreich() As Boolean
         Dim res As DialogResult
 
+        m_DialogAbort = False
         res = m_Dialog.ShowDialog()
         ' Cancel in the question box closes the dialog with OK, so the abort flag has to be
         ' checked before the result.

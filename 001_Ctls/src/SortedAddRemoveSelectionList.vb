@@ -27,7 +27,7 @@ Public MustInherit Class SortedAddRemoveSelectionList(Of T)
     T2.AddRange(collection)
     ' Sorting the copy makes the selected item the lowest new item by the comparer.
     T2.Sort(m_Comparer)
-    MyBase.AddRange(collection)
+    MyBase.AddRange(T2)
     Sort(m_Comparer)
     If T2.Count > 0 Then
       m_SelectedItem = T2(0)

@@ -50,6 +50,7 @@ Public Class SpeichernDialog
     Public Function ShowDialog_Erfolgreich() As Boolean
         Dim res As DialogResult
 
+        m_DialogAbort = False
         res = m_Dialog.ShowDialog()
         ' Cancel in the overwrite question closes the dialog with OK, so the abort flag decides
         ' first.
@@ -65,9 +66,9 @@ Public Class SpeichernDialog
     Private Sub m_Dialog_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles m_Dialog.FileOk
         Dim res As DialogResult
 
-        ' Saving under the document's own path skips both the open check and the overwrite
-        ' question. Only a read-only document is stopped there.
-        If m_File.Pfad <> m_Dialog.FileName Then
+        ' Saving under the document's own path (case ignored, as in IsFileOpen) skips both the
+        ' open check and the overwrite question. Only a read-only document is stopped there.
+        If m_File.Pfad.ToLower <> m_Dialog.FileName.ToLower Then
             If IsFileOpen(m_Dialog.FileName) Then
                 MessageBox.Show("Es ist bereits " & m_Def.Txt_eineDatei & " mit diesem Namen geöffnet." & vbCrLf & _
                               "Bitte schließen Sie " & m_Def.Txt_diegeoeffneteDatei & " oder wählen Sie einen anderen Dateinamen aus.", _

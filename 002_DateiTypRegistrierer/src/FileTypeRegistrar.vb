@@ -55,20 +55,24 @@ Public Class FileTypeRegistrar
 
             Dim OpenKey As Microsoft.Win32.RegistryKey = Schluessel.CreateSubKey("shell\open\command")
             ' Windows puts the opened file's path in place of %1; "/open/" follows it as a further
-            ' argument.
-            OpenKey.SetValue("", AppDirectory & "\" & ExeFileName & " %1 /open/")
+            ' argument. Both paths are quoted, so a space in them does not split them.
+            OpenKey.SetValue("", """" & AppDirectory & "\" & ExeFileName & """ ""%1"" /open/")
+            OpenKey.Close()
 
             If Not IconFileName = "" Then
                 ' Text vor Komma steht für Icon; Text nach Komma für Iconindex!
                 ' Iconindex = 0 bedeutet:     erstes Icon in der Datei verwenden
                 OpenKey = Schluessel.CreateSubKey("DefaultIcon")
                 OpenKey.SetValue("", AppDirectory & "\" & IconFileName & ",0")
+                OpenKey.Close()
             End If
 
+            Schluessel.Close()
             ' The extension key's default value names the key created above, which links the two.
             ' Extension becomes the key name as given; ".xdf" shows as "*.xdf" in the message.
             Schluessel = ClassesRoot.CreateSubKey(Extension)
             Schluessel.SetValue("", AppShortTitle)
+            Schluessel.Close()
             MessageBox.Show("Die Verknüpfung zum aktuellen Dateityp (" & AppTitle & " " & DocumentName & " - *" & Extension & ") im ClassesRoot der Registry war erfolgreich.")
         Catch ex As Exception
             ' Keys written before a failure stay in place.

@@ -241,6 +241,7 @@ Public Class BitmapImage
         s.Dispose()
 
         m_BMP = icon.ToBitmap
+        icon.Dispose()
 
         'Bytearray erzeugen
         s = New System.IO.MemoryStream
@@ -396,6 +397,7 @@ Public Class BitmapImage
         s.Dispose()
 
         m_BMP = icon.ToBitmap()
+        icon.Dispose()
         IsPNG = False
     End Sub
 End Class

@@ -63,6 +63,7 @@ Public Class CreateNewImageCommand
         ' The TempName of the created image is remembered so Redo re-adds this same image instead
         ' of loading the template again.
         m_NewImagePath = m_Datei.Add(m_Format, DirectCast(ImageTemplate, System.Drawing.Bitmap)).TempName
+        ImageTemplate.Dispose()
     End Sub
     Public Overrides ReadOnly Property Name() As String
         Get

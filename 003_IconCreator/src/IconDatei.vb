@@ -250,9 +250,8 @@ Public Class IconDatei
                 SaveImages(img.TempName, icon)
                 m_PersistedImages.Add(img.TempName)
             End If
-
-            result.RemovedImages.Reverse()
         Next
+        result.RemovedImages.Reverse()
 
         'Create Images
         Dim BaseImage As Bitmap
@@ -262,6 +261,7 @@ Public Class IconDatei
         For Each f As IconImageFormat In PreferredFormats()
             result.CreatedImages.Add(Add(f, BaseImage).TempName)
         Next
+        BaseImage.Dispose()
 
         m_Images.SelectedIndex = 0
 

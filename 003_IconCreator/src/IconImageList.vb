@@ -27,7 +27,7 @@ Public Class IconImageList
         ' The copy is sorted on its own so that the first new item in sort order becomes selected.
         ' An empty collection changes nothing and raises no event.
         Hilf.Sort(m_Comparer)
-        MyBase.AddRange(collection)
+        MyBase.AddRange(Hilf)
         MyBase.Sort(m_Comparer)
         If Hilf.Count > 0 Then
             m_SelectedItem = Hilf.Item(0)

@@ -32,7 +32,7 @@ Public Class IconImagePaintItem
       If TextWidth > 0 Then
         Const TextFormatFlags As TextFormatFlags = System.Windows.Forms.TextFormatFlags.VerticalCenter Or _
                                                    System.Windows.Forms.TextFormatFlags.WordEllipsis
-        TextRenderer.DrawText(e.Graphics, m_Text, Control.Font, New Rectangle(60, Me.Rectangle.Top + 2, TextWidth, Me.Rectangle.Height - 4), SystemColors.ControlText, TextFormatFlags)
+        TextRenderer.DrawText(e.Graphics, m_Text, Control.Font, New Rectangle(Me.Rectangle.X + 60, Me.Rectangle.Top + 2, TextWidth, Me.Rectangle.Height - 4), SystemColors.ControlText, TextFormatFlags)
       End If
     End If
   End Sub

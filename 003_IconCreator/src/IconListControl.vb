@@ -30,6 +30,7 @@ Partial Public Class IconListControl
     ''' Stays 0 until the first Resize reaches ChangeHeight.
     ''' </summary>
     Private m_Height As Integer = 0
+    Private m_Width As Integer = 0
     ''' <summary>
     ''' Rows are 56 pixels high, and scroll values are in pixels. For example, 10 items give 560
     ''' pixels of content.
@@ -324,10 +325,11 @@ Partial Public Class IconListControl
     End Sub
 
     Private Sub ChangeHeight(ByVal NewHeight As Integer)
-        ' A change of width alone returns here without recomputing the layout.
-        If m_Height = NewHeight Then Exit Sub
+        ' Returns here only when neither the height nor the width changed.
+        If m_Height = NewHeight AndAlso m_Width = Me.Width Then Exit Sub
 
         m_Height = NewHeight
+        m_Width = Me.Width
         Me.m_ScrollBar.Height = m_Height - 2
 
         Dim sbheight As Integer = m_Items.Count * m_ItemHeight
@@ -371,7 +373,7 @@ Partial Public Class IconListControl
         If Me.m_ScrollBar.Visible Then
             ' Each wheel step moves the view by e.Delta pixels. The new value never goes below
             ' Minimum.
-            Dim nv = Math.Max(Me.m_ScrollBar.Minimum, Math.Min(Me.m_ScrollBar.Maximum - Me.Height, Me.m_ScrollBar.Value - e.Delta))
+            Dim nv = Math.Max(Me.m_ScrollBar.Minimum, Math.Min(Me.m_ScrollBar.Maximum + 1 - Me.Height, Me.m_ScrollBar.Value - e.Delta))
             Me.m_ScrollBar.Value = nv
         End If
     End Sub

@@ -163,6 +163,7 @@ Public Class frm_IconCreator
                 End If
             End If
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub RemoveImage()
