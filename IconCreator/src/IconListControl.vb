@@ -2,7 +2,6 @@ Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
 Imports Ctls
-Imports Ctls.ExtensionMethods
 Imports System.Drawing.Imaging
 
 Partial Public Class IconListControl
@@ -107,8 +106,8 @@ Partial Public Class IconListControl
         Me.Invalidate()
     End Sub
     Private Sub RefreshItemColors()
-        For Each i In m_KnownItems.Keys
-            m_KnownItems(i).RefreshColors()
+        For Each Item In m_KnownItems.Keys
+            m_KnownItems(Item).RefreshColors()
         Next
     End Sub
 
@@ -160,28 +159,28 @@ Partial Public Class IconListControl
     Private Sub OnItemsChanged()
         Me.m_ScrollBarEventsEnabled = False
 
-        ' For example, 10 items in a 200-pixel view: sbheight is 560 and sbmx is 360.
-        Dim sbheight As Integer = m_Items.Count * m_ItemHeight
-        If sbheight > m_Height Then
+        ' For example, 10 items in a 200-pixel view: ItemsTotalHeight is 560 and MaxValue is 360.
+        Dim ItemsTotalHeight As Integer = m_Items.Count * m_ItemHeight
+        If ItemsTotalHeight > m_Height Then
             Me.m_ScrollBar.Visible = True
             ' The 2 extra pixels keep rows clear of the scrollbar and of the right border line.
             Me.m_ItemWidth = Me.Width - Me.m_ScrollBar.Width - 2
-            Me.m_ScrollBar.Maximum = sbheight - 1
-            Dim sbmx = sbheight - m_Height
-            Dim sby As Integer = Math.Max(Math.Min(m_ScrollBar.Value, sbheight - Me.Height), 0)
+            Me.m_ScrollBar.Maximum = ItemsTotalHeight - 1
+            Dim MaxValue = ItemsTotalHeight - m_Height
+            Dim Value As Integer = Math.Max(Math.Min(m_ScrollBar.Value, ItemsTotalHeight - Me.Height), 0)
             If m_Items.SelectedItem Is Nothing = False Then
-                Dim sel = m_Items.IndexOf(m_Items.SelectedItem)
-                Dim selheight = sel * m_ItemHeight
+                Dim SelectedIndex = m_Items.IndexOf(m_Items.SelectedItem)
+                Dim SelectedTop = SelectedIndex * m_ItemHeight
                 ' A selected row above the view is aligned to the top. One below it is aligned to
-                ' the bottom. For example, index 7 gives selheight 392 and sby 392 + 56 - 200 =
+                ' the bottom. For example, index 7 gives SelectedTop 392 and Value 392 + 56 - 200 =
                 ' 248.
-                If selheight < sby Then
-                    sby = selheight
-                ElseIf selheight + m_ItemHeight > sby + m_Height Then
-                    sby = Math.Max(selheight + m_ItemHeight - m_Height, 0)
+                If SelectedTop < Value Then
+                    Value = SelectedTop
+                ElseIf SelectedTop + m_ItemHeight > Value + m_Height Then
+                    Value = Math.Max(SelectedTop + m_ItemHeight - m_Height, 0)
                 End If
             End If
-            Me.m_ScrollBar.Value = Math.Min(Math.Max(sby, 0), sbmx)
+            Me.m_ScrollBar.Value = Math.Min(Math.Max(Value, 0), MaxValue)
             Me.m_ScrollBar.LargeChange = m_Height
         Else
             Me.m_ScrollBar.Visible = False
@@ -200,53 +199,53 @@ Partial Public Class IconListControl
     End Sub
 
     Private Sub ReSetVisibleItems()
-        Dim visibleItems = GetVisibleItems()
-        Dim set_new = False
+        Dim NewVisibleItems = GetVisibleItems()
+        Dim ItemsChanged = False
         ' Paint items are rebuilt only when the set of rows in view changes, compared by
         ' reference.
-        If Me.m_VisibleItems.Count <> visibleItems.Count Then
-            set_new = True
+        If Me.m_VisibleItems.Count <> NewVisibleItems.Count Then
+            ItemsChanged = True
         ElseIf Me.m_VisibleItems.Count > 0 Then
             For i = 0 To Me.m_VisibleItems.Count - 1
-                If Not (Me.m_VisibleItems(i) Is visibleItems(i)) Then
-                    set_new = True
+                If Not (Me.m_VisibleItems(i) Is NewVisibleItems(i)) Then
+                    ItemsChanged = True
                     Exit For
                 End If
             Next
         End If
-        If set_new Then
-            Me.m_VisibleItems = visibleItems
+        If ItemsChanged Then
+            Me.m_VisibleItems = NewVisibleItems
 
             ' Keys are gathered first because the dictionary cannot be changed while it is
             ' enumerated.
-            Dim invisibleKeys As New List(Of IconImage)
-            For Each i In Me.m_KnownItems.Keys
-                If Not Me.m_VisibleItems.Contains(i) Then invisibleKeys.Add(i)
+            Dim KnownItemsToRemove As New List(Of IconImage)
+            For Each Item In Me.m_KnownItems.Keys
+                If Not Me.m_VisibleItems.Contains(Item) Then KnownItemsToRemove.Add(Item)
             Next
-            For Each i In Me.m_VisibleItems
-                If Not Me.m_KnownItems.ContainsKey(i) Then
-                    Dim pi = i.CreatePaintItem(m_Items.SelectedItem Is i)
-                    pi.Control = Me
-                    Me.m_KnownItems.Add(i, pi)
+            For Each Item In Me.m_VisibleItems
+                If Not Me.m_KnownItems.ContainsKey(Item) Then
+                    Dim NewItem = Item.CreatePaintItem(m_Items.SelectedItem Is Item)
+                    NewItem.Control = Me
+                    Me.m_KnownItems.Add(Item, NewItem)
                 End If
             Next
 
-            For Each i In invisibleKeys
-                Me.m_KnownItems(i).DisposeBitmap()
-                Me.m_KnownItems.Remove(i)
+            For Each Item In KnownItemsToRemove
+                Me.m_KnownItems(Item).DisposeBitmap()
+                Me.m_KnownItems.Remove(Item)
             Next
         End If
 
         ' Row rectangles are always recomputed, because the offset moves even when the same rows
         ' stay in view.
         If Me.m_VisibleItems.Count > 0 Then
-            Dim topitem = Me.m_VisibleItems(0)
-            ' For example, index 3 at scroll value 150 gives ypos 18, so the top row may be partly
+            Dim FirstItem = Me.m_VisibleItems(0)
+            ' For example, index 3 at scroll value 150 gives RowTop 18, so the top row may be partly
             ' hidden.
-            Dim ypos = m_Items.IndexOf(topitem) * m_ItemHeight - Me.m_ScrollBar.Value
+            Dim RowTop = m_Items.IndexOf(FirstItem) * m_ItemHeight - Me.m_ScrollBar.Value
             For i = 0 To Me.m_VisibleItems.Count - 1
-                m_KnownItems(Me.m_VisibleItems(i)).Rectangle = New Rectangle(0, ypos, m_ItemWidth, m_ItemHeight)
-                ypos += m_ItemHeight
+                m_KnownItems(Me.m_VisibleItems(i)).Rectangle = New Rectangle(0, RowTop, m_ItemWidth, m_ItemHeight)
+                RowTop += m_ItemHeight
             Next
         End If
     End Sub
@@ -255,10 +254,10 @@ Partial Public Class IconListControl
         If m_Items.Count > 0 Then
             ' Partly visible rows at both ends are included. For example, value 150 and height 200
             ' give rows 2 to 6. An empty list gives no rows.
-            Dim selmin = Me.m_ScrollBar.Value \ Me.m_ItemHeight
-            Dim selmax = Math.Min((Me.m_ScrollBar.Value + Me.m_Height) \ Me.m_ItemHeight, m_Items.Count - 1)
-            Dim cnt = selmax - selmin + 1
-            result.AddRange(m_Items.GetRange(selmin, cnt))
+            Dim FirstIndex = Me.m_ScrollBar.Value \ Me.m_ItemHeight
+            Dim LastIndex = Math.Min((Me.m_ScrollBar.Value + Me.m_Height) \ Me.m_ItemHeight, m_Items.Count - 1)
+            Dim Count = LastIndex - FirstIndex + 1
+            result.AddRange(m_Items.GetRange(FirstIndex, Count))
         End If
         Return result
     End Function
@@ -270,51 +269,51 @@ Partial Public Class IconListControl
         Me.Invalidate()
     End Sub
 
-    Private Sub ListPaintControl_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
-        Dim i As IconImage = Nothing
-        For Each q In m_KnownItems.Keys
-            If m_KnownItems(q).Rectangle.Contains(e.Location) Then
-                i = q
+    Private Sub IconListControl_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        Dim NewMouseDownItem As IconImage = Nothing
+        For Each Item In m_KnownItems.Keys
+            If m_KnownItems(Item).Rectangle.Contains(e.Location) Then
+                NewMouseDownItem = Item
                 Exit For
             End If
         Next
-        SetMouseDown(i)
+        SetMouseDown(NewMouseDownItem)
     End Sub
 
-    Private Sub ListPaintControl_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
+    Private Sub IconListControl_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseLeave
         SetHoovered(Nothing)
     End Sub
 
-    Private Sub ListPaintControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub IconListControl_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         ' Hover is frozen while a button is held.
         If e.Button <> Windows.Forms.MouseButtons.None Then Exit Sub
 
-        Dim i As IconImage = Nothing
-        For Each q In m_KnownItems.Keys
-            If m_KnownItems(q).Rectangle.Contains(e.Location) Then
-                i = q
+        Dim NewHoovered As IconImage = Nothing
+        For Each Item In m_KnownItems.Keys
+            If m_KnownItems(Item).Rectangle.Contains(e.Location) Then
+                NewHoovered = Item
                 Exit For
             End If
         Next
-        SetHoovered(i)
+        SetHoovered(NewHoovered)
     End Sub
 
-    Private Sub ListPaintControl_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub IconListControl_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         SetMouseDown(Nothing)
 
-        Dim i As IconImage = Nothing
-        For Each q In m_KnownItems.Keys
-            If m_KnownItems(q).Rectangle.Contains(e.Location) Then
-                i = q
+        Dim NewSelectedItem As IconImage = Nothing
+        For Each Item In m_KnownItems.Keys
+            If m_KnownItems(Item).Rectangle.Contains(e.Location) Then
+                NewSelectedItem = Item
                 Exit For
             End If
         Next
         ' Selects only when the release lands on the row hovered before the press, so dragging off
         ' a row cancels the click.
-        If Not (i Is Nothing OrElse Not i Is m_HooveredItem) Then m_Items.SelectedItem = i
+        If Not (NewSelectedItem Is Nothing OrElse Not NewSelectedItem Is m_HooveredItem) Then m_Items.SelectedItem = NewSelectedItem
     End Sub
 
-    Private Sub ListPaintControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub IconListControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Keeps a 1-pixel margin for the borders.
         Me.m_ScrollBar.Location = New Point(Me.Width - Me.m_ScrollBar.Width - 1, 1)
         Me.m_ScrollBarEventsEnabled = False
@@ -332,15 +331,15 @@ Partial Public Class IconListControl
         m_Width = Me.Width
         Me.m_ScrollBar.Height = m_Height - 2
 
-        Dim sbheight As Integer = m_Items.Count * m_ItemHeight
-        If sbheight > m_Height Then
+        Dim ItemsTotalHeight As Integer = m_Items.Count * m_ItemHeight
+        If ItemsTotalHeight > m_Height Then
             Me.m_ScrollBar.Visible = True
             Me.m_ItemWidth = Me.Width - Me.m_ScrollBar.Width - 2
-            Me.m_ScrollBar.Maximum = sbheight - 1
+            Me.m_ScrollBar.Maximum = ItemsTotalHeight - 1
             Me.m_ScrollBar.LargeChange = m_Height
-            Dim sbmx = sbheight - m_Height
+            Dim MaxValue = ItemsTotalHeight - m_Height
             ' Restores the remembered offset, clamped to the new maximum.
-            Me.m_ScrollBar.Value = Math.Min(Me.m_LastScrolledValue, sbmx)
+            Me.m_ScrollBar.Value = Math.Min(Me.m_LastScrolledValue, MaxValue)
         Else
             Me.m_ScrollBar.Visible = False
             Me.m_ItemWidth = Me.Width - 1
@@ -361,8 +360,8 @@ Partial Public Class IconListControl
 
         g.DrawLine(m_Renderer.ToolStripBorderPen, Me.Width - 1, 0, Me.Width - 1, Me.Height)
 
-        For Each i In m_KnownItems.Keys
-            m_KnownItems(i).OnPaint(e)
+        For Each Item In m_KnownItems.Keys
+            m_KnownItems(Item).OnPaint(e)
         Next
 
         g.DrawLine(m_Renderer.MenuBorderPen, 0, Me.Height - 1, Me.Width, Me.Height - 1)
@@ -373,8 +372,8 @@ Partial Public Class IconListControl
         If Me.m_ScrollBar.Visible Then
             ' Each wheel step moves the view by e.Delta pixels. The new value never goes below
             ' Minimum.
-            Dim nv = Math.Max(Me.m_ScrollBar.Minimum, Math.Min(Me.m_ScrollBar.Maximum + 1 - Me.Height, Me.m_ScrollBar.Value - e.Delta))
-            Me.m_ScrollBar.Value = nv
+            Dim NewValue = Math.Max(Me.m_ScrollBar.Minimum, Math.Min(Me.m_ScrollBar.Maximum + 1 - Me.Height, Me.m_ScrollBar.Value - e.Delta))
+            Me.m_ScrollBar.Value = NewValue
         End If
     End Sub
 
@@ -414,16 +413,16 @@ Partial Public Class IconListControl
     Private Sub EnsureVisible(ByVal Item As IconImage)
         ' With no scrollbar, every row already fits.
         If Me.m_ScrollBar.Visible = False Then Exit Sub
-        Dim nv = Me.m_ScrollBar.Value
-        Dim gips = m_Items.IndexOf(Item) * m_ItemHeight
-        If Me.m_ScrollBar.Value > gips Then
-            nv = gips
-        ElseIf Me.m_ScrollBar.Value + m_Height < gips + m_ItemHeight Then
-            nv = gips + m_ItemHeight - m_Height
+        Dim NewValue = Me.m_ScrollBar.Value
+        Dim RowTop = m_Items.IndexOf(Item) * m_ItemHeight
+        If Me.m_ScrollBar.Value > RowTop Then
+            NewValue = RowTop
+        ElseIf Me.m_ScrollBar.Value + m_Height < RowTop + m_ItemHeight Then
+            NewValue = RowTop + m_ItemHeight - m_Height
         End If
-        If nv <> Me.m_ScrollBar.Value Then
+        If NewValue <> Me.m_ScrollBar.Value Then
             Me.m_ScrollBarEventsEnabled = False
-            Me.m_ScrollBar.Value = nv
+            Me.m_ScrollBar.Value = NewValue
             ReSetVisibleItems()
             Me.Invalidate()
             Me.m_ScrollBarEventsEnabled = True
