@@ -26,26 +26,26 @@ Public Class BitmapImage
                 pf = Drawing.Imaging.PixelFormat.Format4bppIndexed
         End Select
 
-        Dim colzu As Dictionary(Of Color, Byte) = Nothing
+        Dim ColorIndizes As Dictionary(Of Color, Byte) = Nothing
 
         If BitsPerPixel <= 8 Then
             ' The palette is the default one GDI+ gives a new indexed bitmap of that depth. Only
             ' 32, 8 and 4 set a pixel format here.
-            Using tmp As New Bitmap(16, 16, pf)
-                ReDim m_Colors(tmp.Palette.Entries.Length - 1)
-                For i As Integer = 0 To tmp.Palette.Entries.Length - 1
-                    m_Colors(i) = tmp.Palette.Entries(i)
+            Using PaletteBitmap As New Bitmap(16, 16, pf)
+                ReDim m_Colors(PaletteBitmap.Palette.Entries.Length - 1)
+                For i As Integer = 0 To PaletteBitmap.Palette.Entries.Length - 1
+                    m_Colors(i) = PaletteBitmap.Palette.Entries(i)
                 Next
             End Using
 
             'Create Colzu
-            colzu = New Dictionary(Of Color, Byte)
+            ColorIndizes = New Dictionary(Of Color, Byte)
             Dim cnt As Integer = 0
             ' A duplicate colour keeps its first index, but cnt still advances so each index
             ' matches its palette position.
             For Each c As Color In m_Colors
-                If Not colzu.ContainsKey(c) Then
-                    colzu.Add(c, CByte(cnt))
+                If Not ColorIndizes.ContainsKey(c) Then
+                    ColorIndizes.Add(c, CByte(cnt))
                 End If
 
                 cnt += 1
@@ -123,22 +123,22 @@ Public Class BitmapImage
                 Case 32
                     Runtime.InteropServices.Marshal.Copy(scan0, m_XOR, 0, m_XOR.Length)
 
-                    Dim mline As Integer
-                    Dim mavol As Integer
+                    Dim Line As Integer
+                    Dim AndLine As Integer
                     For y As Integer = 0 To bmpData.Height - 1
-                        mline = rowBase * y
-                        mavol = padAnd * y
+                        Line = rowBase * y
+                        AndLine = padAnd * y
 
                         For x As Integer = 0 To bmpData.Width - 1
                             ' Byte 3 of each BGRA pixel is alpha. Only fully transparent pixels
                             ' get an AND bit; partial alpha stays in the 32-bit colour data.
-                            If m_XOR(mline + 3) = 0 Then
-                                Dim bAnd As Integer = (x >> 3) + mavol
+                            If m_XOR(Line + 3) = 0 Then
+                                Dim bAnd As Integer = (x >> 3) + AndLine
                                 ' Mask bits run from the high bit down. For example, x = 10 sets
                                 ' &H20 in byte 1 of the row.
                                 m_AND(bAnd) = m_AND(bAnd) Or CByte((&H80 >> (x And 7)))
                             End If
-                            mline += 4
+                            Line += 4
                         Next
                     Next
 
@@ -146,11 +146,11 @@ Public Class BitmapImage
                     For y As Integer = 0 To bmpData.Height - 1
                         Dim Line As Integer = PadBytes * y
                         Dim inIndex As Integer = rowBase * y
-                        Dim avol As Integer = padAnd * y
+                        Dim AndLine As Integer = padAnd * y
 
                         For x As Integer = 0 To Width - 1
                             If inData(inIndex + 3) < 128 Then
-                                Dim bAnd As Integer = (x >> 3) + avol
+                                Dim bAnd As Integer = (x >> 3) + AndLine
                                 m_AND(bAnd) = m_AND(bAnd) Or CByte((&H80 >> (x And 7)))
                             Else
                                 m_XOR(Line) = outData(inIndex)
@@ -166,14 +166,14 @@ Public Class BitmapImage
                     For y As Integer = 0 To bmpData.Height - 1
                         Dim Line As Integer = PadBytes * y
                         Dim inIndex As Integer = rowBase * y
-                        Dim avol As Integer = padAnd * y
+                        Dim AndLine As Integer = padAnd * y
 
                         For x As Integer = 0 To Width - 1
                             If inData(inIndex + 3) < 128 Then
-                                Dim bAnd As Integer = (x >> 3) + avol
+                                Dim bAnd As Integer = (x >> 3) + AndLine
                                 m_AND(bAnd) = m_AND(bAnd) Or CByte((&H80 >> (x And 7)))
                             Else
-                                m_XOR(Line) = GetNearColorIndex(Color.FromArgb(outData(inIndex + 2), outData(inIndex + 1), outData(inIndex)), colzu)
+                                m_XOR(Line) = GetNearColorIndex(Color.FromArgb(outData(inIndex + 2), outData(inIndex + 1), outData(inIndex)), ColorIndizes)
                             End If
 
                             Line += 1
@@ -184,20 +184,20 @@ Public Class BitmapImage
                     For y As Integer = 0 To bmpData.Height - 1
                         Dim Line As Integer = PadBytes * y
                         Dim inIndex As Integer = rowBase * y
-                        Dim avol As Integer = padAnd * y
+                        Dim AndLine As Integer = padAnd * y
 
                         For x As Integer = 0 To Me.Width - 1
                             If inData(inIndex + 3) < 128 Then
-                                Dim bAnd As Integer = (x >> 3) + avol
+                                Dim bAnd As Integer = (x >> 3) + AndLine
                                 m_AND(bAnd) = m_AND(bAnd) Or CByte((&H80 >> (x And 7)))
                             Else
                                 Dim b As Integer = (x >> 1) + Line
                                 ' An even x goes into the high nibble and an odd x into the low
                                 ' nibble of the same byte.
                                 If (x And 1) = 0 Then
-                                    m_XOR(b) = m_XOR(b) Or CByte((GetNearColorIndex(Color.FromArgb(outData(inIndex + 2), outData(inIndex + 1), outData(inIndex)), colzu) << 4))
+                                    m_XOR(b) = m_XOR(b) Or CByte((GetNearColorIndex(Color.FromArgb(outData(inIndex + 2), outData(inIndex + 1), outData(inIndex)), ColorIndizes) << 4))
                                 Else
-                                    m_XOR(b) = m_XOR(b) Or GetNearColorIndex(Color.FromArgb(outData(inIndex + 2), outData(inIndex + 1), outData(inIndex)), colzu)
+                                    m_XOR(b) = m_XOR(b) Or GetNearColorIndex(Color.FromArgb(outData(inIndex + 2), outData(inIndex + 1), outData(inIndex)), ColorIndizes)
                                 End If
                             End If
                             inIndex += 4
@@ -210,26 +210,26 @@ Public Class BitmapImage
         'm_XOR wurden in Farbpalette umgerechnet
 
         Dim s As New System.IO.MemoryStream
-        Dim tmp_bw As BinaryWriter = New BinaryWriter(s)
+        Dim bw As BinaryWriter = New BinaryWriter(s)
 
         'Header
-        IconHeader.Write(tmp_bw, 1)
+        IconHeader.Write(bw, 1)
 
         ' This is a single-entry icon in memory, so the data starts at 22 = 6-byte header + one
         ' 16-byte entry. It exists only so Icon can render the preview m_BMP.
-        Dim tmpDir As New IconDirectory(Width, Height, m_Colors.Length, 40 + (4 * m_Colors.Length + m_XOR.Length + m_AND.Length), 22, BitsPerPixel)
-        tmpDir.Write(tmp_bw)
+        Dim Entry As New IconDirectory(Width, Height, m_Colors.Length, 40 + (4 * m_Colors.Length + m_XOR.Length + m_AND.Length), 22, BitsPerPixel)
+        Entry.Write(bw)
 
         ' The DIB height is doubled because inside an icon it counts the XOR and AND masks
         ' together.
         Dim bmih As New BitmapInfoHeader(Width, Width * 2, m_Colors.Length, BitsPerPixel, m_XOR.Length)
-        bmih.Write(tmp_bw)
+        bmih.Write(bw)
 
         For i As Integer = 0 To m_Colors.Length - 1
-            tmp_bw.Write(m_Colors(i).B)
-            tmp_bw.Write(m_Colors(i).G)
-            tmp_bw.Write(m_Colors(i).R)
-            tmp_bw.Write(CByte(0))
+            bw.Write(m_Colors(i).B)
+            bw.Write(m_Colors(i).G)
+            bw.Write(m_Colors(i).R)
+            bw.Write(CByte(0))
         Next
 
         s.Write(m_XOR, 0, m_XOR.Length)
@@ -246,35 +246,33 @@ Public Class BitmapImage
         'Bytearray erzeugen
         s = New System.IO.MemoryStream
 
-        tmp_bw = New BinaryWriter(s)
+        bw = New BinaryWriter(s)
 
-        bmih.Write(tmp_bw)
+        bmih.Write(bw)
 
         For i As Integer = 0 To m_Colors.Length - 1
-            tmp_bw.Write(m_Colors(i).B)
-            tmp_bw.Write(m_Colors(i).G)
-            tmp_bw.Write(m_Colors(i).R)
-            tmp_bw.Write(CByte(0))
+            bw.Write(m_Colors(i).B)
+            bw.Write(m_Colors(i).G)
+            bw.Write(m_Colors(i).R)
+            bw.Write(CByte(0))
         Next
 
         s.Write(m_XOR, 0, m_XOR.Length)
         s.Write(m_AND, 0, m_AND.Length)
 
-        Dim daten As Byte() = s.ToArray()
-
         ' The stored data is the same DIB without the icon header and entry; SaveImages writes
         ' those itself.
-        m_OriginalImageData = daten
+        m_OriginalImageData = s.ToArray()
 
         'Header erzeugen
-        Dim clU As Integer = 0
+        Dim ColorCount As Integer = 0
         ' Only 4 bpp gives a colour count. For 8 bpp the count of 256 does not fit the byte field,
         ' so 0 is written.
         If BitsPerPixel = 4 Then
-            clU = 16
+            ColorCount = 16
         End If
 
-        m_OriginalDirectory = New IconDirectory(m_BMP.Width, m_BMP.Height, clU, m_OriginalImageData.Length, 0, BitsPerPixel)
+        m_OriginalDirectory = New IconDirectory(m_BMP.Width, m_BMP.Height, ColorCount, m_OriginalImageData.Length, 0, BitsPerPixel)
     End Sub
 
     ''' <summary>
@@ -381,15 +379,15 @@ Public Class BitmapImage
 
         'Header erzeugen
         Dim s As New System.IO.MemoryStream
-        Dim tmp_bw As BinaryWriter = New BinaryWriter(s)
+        Dim bw As BinaryWriter = New BinaryWriter(s)
 
         'Header
-        IconHeader.Write(tmp_bw, 1)
+        IconHeader.Write(bw, 1)
 
-        Dim tmp As New IconDirectory(Width, Height, CInt(bmpHd.biClrUsed), ImageData.Length, 22, BitsPerPixel)
-        tmp.Write(tmp_bw)
+        Dim Entry As New IconDirectory(Width, Height, CInt(bmpHd.biClrUsed), ImageData.Length, 22, BitsPerPixel)
+        Entry.Write(bw)
 
-        tmp_bw.Write(ImageData)
+        bw.Write(ImageData)
         s.Position = 0
 
         Dim icon As New Icon(s, Width, Height)
@@ -398,6 +396,5 @@ Public Class BitmapImage
 
         m_BMP = icon.ToBitmap()
         icon.Dispose()
-        IsPNG = False
     End Sub
 End Class

@@ -26,74 +26,74 @@ Public Class ColorIndexer
         'Wird zum Indexieren natürlich nur die EINE der beiden gleichen Farben verwendet
         'Gibt es dann die Anzahl verwendeter Farbe wird das berücksichtigt
 
-        Dim Helper As Integer() = New Integer(Colors.Length - 1) {}
+        Dim FirstIndizes As Integer() = New Integer(Colors.Length - 1) {}
         Dim ColorIndizes As New Dictionary(Of Color, Byte)
         Dim ColorUseCount As New Dictionary(Of Color, Integer)
         ' Only the first index of a colour that appears twice in the palette goes into the lookup,
         ' so an exact match never picks the later duplicate. Indices are stored as Byte, so the
         ' palette must have at most 256 entries.
-        For LCopy2 As Integer = 0 To PaletteColors.Length - 1
-            If Not ColorIndizes.ContainsKey(PaletteColors(LCopy2)) Then
-                ColorIndizes.Add(PaletteColors(LCopy2), LCopy2)
-                ColorUseCount.Add(PaletteColors(LCopy2), 0)
+        For i As Integer = 0 To PaletteColors.Length - 1
+            If Not ColorIndizes.ContainsKey(PaletteColors(i)) Then
+                ColorIndizes.Add(PaletteColors(i), i)
+                ColorUseCount.Add(PaletteColors(i), 0)
             End If
         Next
-        Dim NONPALETTEPIXELCOUNT As Integer = 0
-        For LCopy2 As Integer = 0 To Colors.Length - 1
-            If Colors(LCopy2).A < 128 Then
-                Helper(LCopy2) = -1
-                NONPALETTEPIXELCOUNT += 1
+        Dim TransparentPixelCount As Integer = 0
+        For i As Integer = 0 To Colors.Length - 1
+            If Colors(i).A < 128 Then
+                FirstIndizes(i) = -1
+                TransparentPixelCount += 1
             Else
-                Dim Index As Integer = GetNearColorIndex(Colors(LCopy2), PaletteColors, ColorIndizes)
+                Dim Index As Integer = GetNearColorIndex(Colors(i), PaletteColors, ColorIndizes)
                 ' Use is counted per colour rather than per slot, so duplicate palette entries
                 ' share one counter.
                 ColorUseCount(PaletteColors(Index)) = ColorUseCount(PaletteColors(Index)) + 1
-                Helper(LCopy2) = Index
+                FirstIndizes(i) = Index
             End If
         Next
 
         ' Without transparent pixels the first-pass indices are final and TransparentColorIndex
         ' stays -1.
-        If NONPALETTEPIXELCOUNT = 0 Then 'Keine Transparenten Pixel
+        If TransparentPixelCount = 0 Then 'Keine Transparenten Pixel
             ReDim m_Indizes(Colors.Length - 1)
-            For LCopy2 As Integer = 0 To Colors.Length - 1
-                m_Indizes(LCopy2) = Helper(LCopy2)
+            For i As Integer = 0 To Colors.Length - 1
+                m_Indizes(i) = FirstIndizes(i)
             Next
         Else
             ' The transparent slot is the palette entry used by the fewest opaque pixels. The
             ' comparison is strict, so on a tie the lowest index wins.
-            Dim InvalidColor As Integer = Integer.MaxValue
-            Dim RD As Integer = 0
+            Dim MinUseCount As Integer = Integer.MaxValue
+            Dim PaletteIndex As Integer = 0
             For Each Col As Color In PaletteColors
-                If ColorUseCount(Col) < InvalidColor Then
-                    InvalidColor = ColorUseCount(Col)
-                    m_TransparentColorIndex = RD
+                If ColorUseCount(Col) < MinUseCount Then
+                    MinUseCount = ColorUseCount(Col)
+                    m_TransparentColorIndex = PaletteIndex
                 End If
-                RD += 1
+                PaletteIndex += 1
             Next
             ' This array only keeps the transparent entry out of the nearest-colour search. The
             ' lookup still maps to positions in the full palette, so the stored indices match the
             ' bitmap's own palette.
-            Dim NEWPaletteColors(PaletteColors.Length - 2) As Color
+            Dim NewPaletteColors(PaletteColors.Length - 2) As Color
             ColorIndizes.Clear()
-            For LCopy2 As Integer = 0 To PaletteColors.Length - 1
-                If LCopy2 <> m_TransparentColorIndex Then
-                    If LCopy2 < m_TransparentColorIndex Then
-                        NEWPaletteColors(LCopy2) = PaletteColors(LCopy2)
-                    ElseIf LCopy2 > m_TransparentColorIndex Then
-                        NEWPaletteColors(LCopy2 - 1) = PaletteColors(LCopy2)
+            For i As Integer = 0 To PaletteColors.Length - 1
+                If i <> m_TransparentColorIndex Then
+                    If i < m_TransparentColorIndex Then
+                        NewPaletteColors(i) = PaletteColors(i)
+                    ElseIf i > m_TransparentColorIndex Then
+                        NewPaletteColors(i - 1) = PaletteColors(i)
                     End If
-                    If Not ColorIndizes.ContainsKey(PaletteColors(LCopy2)) Then
-                        ColorIndizes.Add(PaletteColors(LCopy2), LCopy2)
+                    If Not ColorIndizes.ContainsKey(PaletteColors(i)) Then
+                        ColorIndizes.Add(PaletteColors(i), i)
                     End If
                 End If
             Next
             ReDim m_Indizes(Colors.Length - 1)
-            For LCopy2 As Integer = 0 To Colors.Length - 1
-                If Colors(LCopy2).A < 128 Then
-                    m_Indizes(LCopy2) = m_TransparentColorIndex
+            For i As Integer = 0 To Colors.Length - 1
+                If Colors(i).A < 128 Then
+                    m_Indizes(i) = m_TransparentColorIndex
                 Else
-                    m_Indizes(LCopy2) = GetNearColorIndex(Colors(LCopy2), NEWPaletteColors, ColorIndizes)
+                    m_Indizes(i) = GetNearColorIndex(Colors(i), NewPaletteColors, ColorIndizes)
                 End If
             Next
         End If
@@ -108,25 +108,25 @@ Public Class ColorIndexer
     ''' </summary>
     Private Function GetNearColorIndex(ByVal SCol As System.Drawing.Color, ByVal PaletteColors As System.Drawing.Color(), ByVal ColorIndizes As Dictionary(Of Color, Byte)) As Byte
         If ColorIndizes.ContainsKey(SCol) Then Return ColorIndizes(SCol)
-        Dim kcol As Color = Nothing
-        Dim dC As Integer = Integer.MaxValue
+        Dim NearestColor As Color = Nothing
+        Dim MinDistance As Integer = Integer.MaxValue
         For Each Col As System.Drawing.Color In PaletteColors
             Dim dR As Integer = (CInt(Col.R) - CInt(SCol.R))
             Dim dG As Integer = (CInt(Col.G) - CInt(SCol.G))
             Dim dB As Integer = (CInt(Col.B) - CInt(SCol.B))
-            Dim dCol As Integer = (dR * dR + dG * dG + dB * dB)
-            If dCol < dC Then
-                kcol = Col
-                dC = dCol
+            Dim Distance As Integer = (dR * dR + dG * dG + dB * dB)
+            If Distance < MinDistance Then
+                NearestColor = Col
+                MinDistance = Distance
                 ' A distance of zero cannot be beaten, so the search stops early.
-                If dC = 0 Then
-                    GetNearColorIndex = ColorIndizes(kcol)
+                If MinDistance = 0 Then
+                    GetNearColorIndex = ColorIndizes(NearestColor)
                     ColorIndizes.Add(SCol, GetNearColorIndex)
                     Exit Function
                 End If
             End If
         Next
-        GetNearColorIndex = ColorIndizes(kcol)
+        GetNearColorIndex = ColorIndizes(NearestColor)
         ColorIndizes.Add(SCol, GetNearColorIndex)
     End Function
 End Class

@@ -25,9 +25,9 @@ Public Class PNGImage
         MyBase.m_BMP.Save(OS, Imaging.ImageFormat.Png)
         m_OriginalImageData = OS.ToArray
         ' The directory colour count is 16 only for 4-bit images and 0 for every other depth.
-        Dim BPP As Integer = 0
-        If BitsPerPixel = 4 Then BPP = 16
-        m_OriginalDirectory = New IconDirectory(m_BMP.Width, m_BMP.Height, BPP, m_OriginalImageData.Length, 0, BitsPerPixel)
+        Dim ColorCount As Integer = 0
+        If BitsPerPixel = 4 Then ColorCount = 16
+        m_OriginalDirectory = New IconDirectory(m_BMP.Width, m_BMP.Height, ColorCount, m_OriginalImageData.Length, 0, BitsPerPixel)
     End Sub
 
     ''' <summary>
@@ -74,8 +74,8 @@ Public Class PNGImage
                     iImage2.UnlockBits(bmData2)
 
                     Dim Farben As Color() = New Color(Width * Width - 1) {}
-                    For LCopy As Integer = 0 To Width * Width - 1
-                        Dim Pos As Integer = LCopy * 4
+                    For i As Integer = 0 To Width * Width - 1
+                        Dim Pos As Integer = i * 4
                         ' Pixels lie in memory as B, G, R, A, so the offsets run backwards.
                         Dim bmColor As Color = Color.FromArgb( _
                             alphaChannelData(Pos + 3), _
@@ -87,11 +87,11 @@ Public Class PNGImage
                         ' background, which is otherwise lost once the image is indexed.
                         Select Case bmColor.A
                             Case 255
-                                Farben(LCopy) = bmColor
+                                Farben(i) = bmColor
                             Case Is < 128
-                                Farben(LCopy) = Color.Transparent
+                                Farben(i) = Color.Transparent
                             Case Else
-                                Farben(LCopy) = Color.FromArgb( _
+                                Farben(i) = Color.FromArgb( _
                                            noAlpha(Pos + 3), _
                                            noAlpha(Pos + 2), _
                                            noAlpha(Pos + 1), _
@@ -118,9 +118,8 @@ Public Class PNGImage
                         Dim InColorData As Byte() = .Indizes
                         Dim OutColorData As Byte() = New Byte(LineBreite * Width - 1) {}
                         Dim LineCount As Integer = Width
-                        ' 8 bpp gives case 4 and 4 bpp gives case 0.
-                        Select Case BitsPerPixel - 4
-                            Case 4
+                        Select Case BitsPerPixel
+                            Case 8
                                 For LCy As Integer = 0 To LineCount - 1
                                     Dim OPos As Integer = LineBreite * LCy
                                     Dim IPos As Integer = Width * LCy
@@ -130,7 +129,7 @@ Public Class PNGImage
                                         IPos += 1
                                     Next
                                 Next
-                            Case 0
+                            Case 4
                                 For LCy As Integer = 0 To LineCount - 1
                                     Dim OPos As Integer = LineBreite * LCy
                                     Dim IPos As Integer = Width * LCy
@@ -139,11 +138,11 @@ Public Class PNGImage
                                         ' nibble. x = 5 lands in byte OPos + 2, low nibble. OR
                                         ' works only because the buffer starts zeroed and indices
                                         ' stay below 16.
-                                        Dim Hilf As Integer = (LCx >> 1) + OPos
+                                        Dim BytePos As Integer = (LCx >> 1) + OPos
                                         If (LCx And 1) = 0 Then
-                                            OutColorData(Hilf) = OutColorData(Hilf) Or (InColorData(IPos) << 4)
+                                            OutColorData(BytePos) = OutColorData(BytePos) Or (InColorData(IPos) << 4)
                                         Else
-                                            OutColorData(Hilf) = OutColorData(Hilf) Or (InColorData(IPos))
+                                            OutColorData(BytePos) = OutColorData(BytePos) Or (InColorData(IPos))
                                         End If
                                         IPos += 1
                                     Next
