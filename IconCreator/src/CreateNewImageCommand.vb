@@ -41,14 +41,14 @@ Public Class CreateNewImageCommand
     Private m_TemplateImagePath As String
     Private m_ReplacedImagePath As String
     Private m_NewImagePath As String
-    Public Sub New(ByVal Datei As IconDatei, ByVal ReplacedImage As IconImage, ByVal NewFomat As IconImageFormat, ByVal TemplateImagePath As String)
+    Public Sub New(ByVal Datei As IconDatei, ByVal ReplacedImage As IconImage, ByVal NewFormat As IconImageFormat, ByVal TemplateImagePath As String)
         m_Datei = Datei
         If ReplacedImage Is Nothing Then
             m_ReplacedImagePath = ""
         Else
             m_ReplacedImagePath = ReplacedImage.TempName
         End If
-        m_Format = NewFomat
+        m_Format = NewFormat
         m_TemplateImagePath = TemplateImagePath
     End Sub
 
@@ -104,14 +104,14 @@ Public Class CreateImageCloneCommand
     Private m_TemplateImagePath As String
     Private m_ReplacedImagePath As String
     Private m_NewImagePath As String
-    Public Sub New(ByVal Datei As IconDatei, ByVal ReplacedImage As IconImage, ByVal NewFomat As IconImageFormat, ByVal TemplateImage As IconImage)
+    Public Sub New(ByVal Datei As IconDatei, ByVal ReplacedImage As IconImage, ByVal NewFormat As IconImageFormat, ByVal TemplateImage As IconImage)
         m_Datei = Datei
         If ReplacedImage Is Nothing Then
             m_ReplacedImagePath = ""
         Else
             m_ReplacedImagePath = ReplacedImage.TempName
         End If
-        m_Format = NewFomat
+        m_Format = NewFormat
         m_TemplateImagePath = TemplateImage.TempName
     End Sub
 

@@ -23,15 +23,13 @@ Public Class IconDateiDefinition
     ''' Builds a new IconDatei on every call; nothing is cached or shared between calls.
     ''' </summary>
     Public Overrides Function CreateFile(ByVal FileName As String) As Ctls.Datei
-        Dim file As New IconDatei(FileName)
-        Return file
+        Return New IconDatei(FileName)
     End Function
     ''' <summary>
     ''' Each call opens a separate editor window instance.
     ''' </summary>
     Public Overrides Function CreateForm() As System.Windows.Forms.Form
-        Dim frm As New frm_IconCreator()
-        Return frm
+        Return New frm_IconCreator()
     End Function
 
     Public Overrides ReadOnly Property AppTitle() As String

@@ -84,7 +84,7 @@ Public Class frm_IconCreator
         Me.Text = My.Application.Manager.AnwendungsTitel & " - " & m_Datei.FormText
     End Sub
 
-    Private Sub frm_PixelPainter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frm_IconCreator_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The file is bound in Load, not in New, so m_Datei, m_Images and m_UndoManager are
         ' Nothing until then.
         m_Datei = My.Application.Manager.GetFile(Me)
@@ -103,9 +103,7 @@ Public Class frm_IconCreator
     ''' selected. An edit to that image does not refresh the painter or the status text.
     ''' </summary>
     Private Sub m_Images_SelectedItemChanged() Handles m_Images.Changed, m_Images.SelectedItemChanged
-        Dim newSelectedItem As IconImage = m_Images.SelectedItem
-
-        SetSelectedImage(newSelectedItem)
+        SetSelectedImage(m_Images.SelectedItem)
     End Sub
 
     Private Sub SetSelectedImage(ByVal NewSelectedImage As IconImage)
@@ -317,7 +315,7 @@ Public Class frm_IconCreator
         m_frm_Options.Close()
     End Sub
 
-    Private Sub m_frm_Colors_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles m_frm_Options.FormClosing
+    Private Sub m_frm_Options_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles m_frm_Options.FormClosing
         My.Settings.RendererStretch = m_Renderer.StretchFactor
         My.Settings.RendererHue = m_Renderer.ControlHue
 

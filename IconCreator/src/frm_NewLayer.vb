@@ -139,15 +139,15 @@ Public Class frm_NewLayer
 
     Private Sub ButtonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
 
-        Dim b As Boolean = False
+        Dim Exists As Boolean = False
         For Each img As IconImage In Me.m_Images
             If img.CompareTo(Me.m_ResultFormat) = 0 Then
-                b = True
+                Exists = True
                 Exit For
             End If
         Next
 
-        If b Then
+        If Exists Then
             Dim Antwort As DialogResult = MessageBox.Show("Es existiert bereits ein Bild mit dem ausgewählten Format." & vbCrLf & "Soll es überschrieben werden?", My.Application.Manager.AnwendungsTitel, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
 
             Select Case Antwort
