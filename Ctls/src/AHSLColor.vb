@@ -39,6 +39,6 @@ Public Class AHSLColor
 
     Public Function DisplayColor() As Color
         ' Alpha comes from the original color because only RGB is rebuilt from HSL.
-        Return Color.FromArgb(CInt(m_A), m_StretchedColor.ToRGB())
+        Return Color.FromArgb(m_A, m_StretchedColor.ToRGB())
     End Function
 End Class

@@ -21,8 +21,8 @@ Public Class BiColorTimer
 
         ' Clamps the total to 0..2000 ms and splits it over 20 steps, so 1000 ms gives 50 ms.
         ' The floor of 1 keeps Interval positive.
-        Dim meta As Single = Math.Max(0.0F, Math.Min(CSng(Milliseconds), 2000.0F))
-        m_Timer.Interval = CInt(Math.Max(1.0, Math.Round(CDbl(meta / 20.0F))))
+        Dim Ms As Single = Math.Max(0.0F, Math.Min(Milliseconds, 2000.0F))
+        m_Timer.Interval = CInt(Math.Max(1.0, Math.Round(Ms / 20.0F)))
     End Sub
 
     Public ReadOnly Property ActiveColors() As BiColor

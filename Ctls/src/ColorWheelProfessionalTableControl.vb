@@ -181,14 +181,14 @@ Partial Public Class ColorWheelProfessionalTableControl
             ByVal StretchFactor As Decimal) As Color
         m_ToolStripGradientMiddle.GetStretchedColor(m_MidHue, StretchFactor)
         ' The first stretch around m_MidHue only serves to read StretchedHue. For example, a mid
-        ' hue of 0.4, a stretched hue of 0.5 and Hue 0.25 give a local mid of 0.25 and a change
-        ' factor of 0.15.
-        Dim LocalHooveredMidHue As Decimal _
+        ' hue of 0.4, a stretched hue of 0.5 and Hue 0.25 give an offset of 0.25 and a new mid of
+        ' 0.15.
+        Dim HueOffset As Decimal _
             = CDec(m_ToolStripGradientMiddle.StretchedHue - Hue)
-        Dim LocalChangeFactor As Decimal = m_MidHue - LocalHooveredMidHue
-        m_ButtonCheckedGradientEnd.GetStretchedColor(LocalChangeFactor, _
+        Dim NewMid As Decimal = m_MidHue - HueOffset
+        m_ButtonCheckedGradientEnd.GetStretchedColor(NewMid, _
             StretchFactor)
-        m_ToolStripGradientMiddle.GetStretchedColor(LocalChangeFactor, _
+        m_ToolStripGradientMiddle.GetStretchedColor(NewMid, _
             StretchFactor)
         Return m_ButtonCheckedGradientEnd.DisplayColor
     End Function
@@ -196,12 +196,12 @@ Partial Public Class ColorWheelProfessionalTableControl
     Private Function GetToolStripGradientMiddleColor(ByVal Hue As Double, _
             ByVal StretchFactor As Decimal) As Color
         m_ToolStripGradientMiddle.GetStretchedColor(m_MidHue, StretchFactor)
-        Dim LocalHooveredMidHue As Decimal _
+        Dim HueOffset As Decimal _
             = CDec(m_ToolStripGradientMiddle.StretchedHue - Hue)
-        Dim LocalChangeFactor As Decimal = m_MidHue - LocalHooveredMidHue
-        m_ButtonCheckedGradientEnd.GetStretchedColor(LocalChangeFactor, _
+        Dim NewMid As Decimal = m_MidHue - HueOffset
+        m_ButtonCheckedGradientEnd.GetStretchedColor(NewMid, _
             StretchFactor)
-        m_ToolStripGradientMiddle.GetStretchedColor(LocalChangeFactor, _
+        m_ToolStripGradientMiddle.GetStretchedColor(NewMid, _
             StretchFactor)
         Return m_ToolStripGradientMiddle.DisplayColor
     End Function
@@ -275,12 +275,12 @@ Partial Public Class ColorWheelProfessionalTableControl
             ' The 12 pixel boxes are one pixel wider on each side than the 10 pixel marker, so the
             ' outline is erased and redrawn completely.
             Dim OldPos As Rectangle = New Rectangle( _
-                CInt(m_MarkerPosition.X) - 6, CInt(m_MarkerPosition.Y) - 6, _
+                m_MarkerPosition.X - 6, m_MarkerPosition.Y - 6, _
                 12, _
                 12)
             m_MarkerPosition = NewPos
             Dim NewR As Rectangle = New Rectangle( _
-                CInt(m_MarkerPosition.X) - 6, CInt(m_MarkerPosition.Y) - 6, _
+                m_MarkerPosition.X - 6, m_MarkerPosition.Y - 6, _
                 12, _
                 12)
             Invalidate(Rectangle.Union(OldPos, NewR))

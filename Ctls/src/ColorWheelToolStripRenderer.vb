@@ -24,7 +24,6 @@ Public Class ColorWheelToolStripRenderer
     ''' </summary>
     Public Sub New(ByVal Table As ColorWheelProfessionalTable)
         MyBase.New(Table)
-        m_Table = New ColorWheelProfessionalTable
         m_Table = Table
         ' The pens must exist before the first render call reads them.
         RefreshPens()

@@ -49,8 +49,7 @@ Public Class CommandGroup
     ''' </summary>
     Public Overrides Sub Undo()
         For i As Integer = m_commands.Count - 1 To 0 Step -1
-            Dim cmd As Ctls.Command = m_commands(i)
-            cmd.Undo()
+            m_commands(i).Undo()
         Next
     End Sub
 

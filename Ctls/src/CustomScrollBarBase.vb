@@ -319,13 +319,13 @@ Public MustInherit Class CustomScrollBarBase
             ' 0..99 with LargeChange 10. Larger values are capped so the thumb stays inside the
             ' track.
             Dim ScrollValueRange As Single = m_Maximum - m_LargeChange + 1
-            Dim Value As Single = Math.Min(CType(m_Value, Single), ScrollValueRange)
+            Dim Value As Single = Math.Min(m_Value, ScrollValueRange)
             Dim Range As Single = ScrollValueRange - m_Minimum
 
             'Backgrund - Buttontop - Buttonbottom - Buttonscroll
             Dim Length As Single = (m_AreaBackground.Length - m_AreaButtonTop.Length - m_AreaButtonBottom.Length - ScrollButtonLength)
             Dim Padding As Single
-            Dim LengthTop As Int32 = CInt(0)
+            Dim LengthTop As Int32 = 0
             ' Range is zero when LargeChange covers every value. The thumb then stays at the top
             ' instead of dividing by zero.
             If Range <> 0 Then

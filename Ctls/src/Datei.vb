@@ -85,12 +85,12 @@ Public MustInherit Class Datei
 
     Private m_FormText As String = ""
     Private Sub RefreshTopText()
-        Dim Tmp As String = m_DisplayName
+        Dim NewFormText As String = m_DisplayName
         ' The title is the name plus the read-only suffix. FormText_Changed is raised only
         ' when this text really changes.
-        If m_IsReadOnly Then Tmp += " (schreibgeschützt)"
-        If m_FormText <> Tmp Then
-            m_FormText = Tmp
+        If m_IsReadOnly Then NewFormText += " (schreibgeschützt)"
+        If m_FormText <> NewFormText Then
+            m_FormText = NewFormText
             RaiseEvent FormText_Changed()
         End If
     End Sub

@@ -85,10 +85,10 @@ Public Class FormsManager
 
         ' Paths are compared case-insensitively. Only writable copies count, so a file that is
         ' open only as read-only copies is opened writable without asking.
-        Dim tmp As String = Path.ToLower
+        Dim Name As String = Path.ToLower
         For Each frm As Form In m_OpenForms
             Dim df As Datei = m_OpenFiles.Item(frm)
-            If df.Pfad.ToLower = tmp AndAlso Not df.IsReadOnly Then
+            If df.Pfad.ToLower = Name AndAlso Not df.IsReadOnly Then
                 IsAlreadyOpen = True
                 Exit For
             End If
@@ -181,13 +181,13 @@ Public Class FormsManager
             If File.Pfad <> "" AndAlso Not File.IsReadOnly Then
                 ' Direktes Speichern
                 Try
-                    Dim Tmp As Boolean = File.Speichern(File.Pfad)
-                    If Tmp Then
+                    Dim Saved As Boolean = File.Speichern(File.Pfad)
+                    If Saved Then
                         ' The snapshot is refreshed only when Speichern returns True, so after
                         ' a failure the document still counts as changed.
                         File.Zustand_Speichern()
                     End If
-                    Return Tmp
+                    Return Saved
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, m_Def.AppTitle & " - Fehler beim Speichern", MessageBoxButtons.OK)
                 End Try

@@ -193,7 +193,7 @@ Partial Public MustInherit Class GlassButtonPainter
     ''' always opaque.
     ''' </summary>
     Private Function GetSymbolWhite() As Color
-        Dim Alpha As Single = CSng(m_ActiveColor.A)
+        Dim Alpha As Single = m_ActiveColor.A
         Dim StepR As Single = CSng(255 - m_ActiveColor.R) / 4
         Dim StepG As Single = CSng(255 - m_ActiveColor.G) / 4
         Dim StepB As Single = CSng(255 - m_ActiveColor.B) / 4

@@ -115,13 +115,13 @@ Partial Public Class GlassScrollBarBackgroundPainter
     Private Sub CreateOwnBrushes(ByVal BaseColor As Color)
         m_ActiveBackColor = BaseColor
 
-        Dim LessHSLColor As Color
+        Dim LightColor As Color
         Dim ScrollBarHSLColor As New HSLColor(BaseColor)
         Dim ActiveHSLColor As HSLColor
 
         ActiveHSLColor = New HSLColor(ScrollBarHSLColor)
         ActiveHSLColor.Lightness += 0.03
-        LessHSLColor = ActiveHSLColor.ToRGB()
+        LightColor = ActiveHSLColor.ToRGB()
 
         ActiveHSLColor = New HSLColor(ScrollBarHSLColor)
         ActiveHSLColor.Lightness -= 0.05
@@ -133,7 +133,7 @@ Partial Public Class GlassScrollBarBackgroundPainter
 
         If m_LeftPen IsNot Nothing Then m_LeftPen.Dispose()
         If m_BottomPen IsNot Nothing Then m_BottomPen.Dispose()
-        m_LeftPen = New Pen(LessHSLColor)
+        m_LeftPen = New Pen(LightColor)
         m_BottomPen = New Pen(m_RightGradientEndColor)
     End Sub
 End Class

@@ -158,18 +158,18 @@ Partial Public Class GlassScrollButtonPainter
     ''' (0,0,17,100) gives (1,0,14,99).
     ''' </summary>
     Public Overrides Function GetButtonRectangle() As Rectangle
-        Dim tmp As Rectangle = Area.Rectangle
-        Dim tmp2 As New Rectangle(tmp.X, tmp.Y, tmp.Width - 1, tmp.Height - 1)
+        Dim R As Rectangle = Area.Rectangle
+        Dim Rect As New Rectangle(R.X, R.Y, R.Width - 1, R.Height - 1)
 
         If (Area.Orientation = Windows.Forms.Orientation.Vertical) Then
             ' is vertical    
-            tmp2.Inflate(-1, 0)
+            Rect.Inflate(-1, 0)
         Else
             ' is horizontal
-            tmp2.Inflate(0, -1)
+            Rect.Inflate(0, -1)
         End If
 
-        Return tmp2
+        Return Rect
     End Function
 
     ''' <summary>
@@ -203,7 +203,7 @@ Partial Public Class GlassScrollButtonPainter
 
         Dim graphic As Graphics = e.Graphics
         ' The loop offsets this copy, so m_BrushRect keeps its position for the next paint.
-        Dim tmpSize As New Rectangle(m_BrushRect.X, m_BrushRect.Y, m_BrushRect.Width, m_BrushRect.Height)
+        Dim LineRect As Rectangle = m_BrushRect
 
         graphic.FillRectangle(m_FullBrush, m_FullRect)
 
@@ -215,17 +215,17 @@ Partial Public Class GlassScrollButtonPainter
             ' Three grip lines are drawn, each as a color line followed by a shadow line.
             ' Offsets from m_BrushRect: color at 2, 5 and 8; shadow at 3, 6 and 9.
             For i As Integer = 0 To 2
-                tmpSize.Offset(0, 2)
-                graphic.FillRectangle(m_ColorBrush, tmpSize)
-                tmpSize.Offset(0, 1)
-                graphic.FillRectangle(m_ShadowBrush, tmpSize)
+                LineRect.Offset(0, 2)
+                graphic.FillRectangle(m_ColorBrush, LineRect)
+                LineRect.Offset(0, 1)
+                graphic.FillRectangle(m_ShadowBrush, LineRect)
             Next
         Else
             For i As Integer = 0 To 2
-                tmpSize.Offset(2, 0)
-                graphic.FillRectangle(m_ColorBrush, tmpSize)
-                tmpSize.Offset(1, 0)
-                graphic.FillRectangle(m_ShadowBrush, tmpSize)
+                LineRect.Offset(2, 0)
+                graphic.FillRectangle(m_ColorBrush, LineRect)
+                LineRect.Offset(1, 0)
+                graphic.FillRectangle(m_ShadowBrush, LineRect)
             Next
         End If
 

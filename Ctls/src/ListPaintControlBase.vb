@@ -49,8 +49,8 @@ Partial Public MustInherit Class ListPaintControlBase
         m_ScrollBar = New GlassScrollBar
         m_ScrollBar.Renderer = m_Renderer
         m_Renderer.ControlHue = 0.6
-        ' A quarter of a row: 56 / 4 = 14.
-        m_ScrollBar.SmallChange = 14I
+        ' A quarter of a row.
+        m_ScrollBar.SmallChange = m_ItemHeight \ 4
         Me.Controls.Add(m_ScrollBar)
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint Or ControlStyles.DoubleBuffer, True)
         OnItemsChanged()
@@ -84,7 +84,7 @@ Partial Public MustInherit Class ListPaintControlBase
                 ' rebuilds the rows.
                 m_ScrollBarEventsEnabled = False
                 m_LastScrolledValue = 0
-                m_ScrollBar.Value = 0I
+                m_ScrollBar.Value = 0
                 m_ScrollBarEventsEnabled = True
                 OnItemsChanged()
             End If
@@ -141,7 +141,7 @@ Partial Public MustInherit Class ListPaintControlBase
         Dim ItemsTotalHeight As Integer = m_Items.Count * m_ItemHeight
         If ItemsTotalHeight > m_Height Then
             m_ScrollBar.Visible = True
-            m_ItemWidth = Me.Width - m_ScrollBar.Width - 2I
+            m_ItemWidth = Me.Width - m_ScrollBar.Width - 2
             m_ScrollBar.Maximum = ItemsTotalHeight - 1
             ' The value range is 0 to total height minus view height. For example, 560 px of rows
             ' in a 200 px view scrolls from 0 to 360.
@@ -158,12 +158,12 @@ Partial Public MustInherit Class ListPaintControlBase
                     Value = Math.Max((SelectedTop + m_ItemHeight) - m_Height, 0)
                 End If
             End If
-            m_ScrollBar.Value = Math.Min(Math.Max(Value, 0I), MaxValue)
+            m_ScrollBar.Value = Math.Min(Math.Max(Value, 0), MaxValue)
             m_ScrollBar.LargeChange = m_Height
         Else
             m_ScrollBar.Visible = False
             m_ItemWidth = Me.Width - 1
-            m_ScrollBar.Value = 0I
+            m_ScrollBar.Value = 0
         End If
         ' Must run after the scroll value is set, because the visible range is computed from it.
         ReSetVisibleItems()
@@ -309,7 +309,7 @@ Partial Public MustInherit Class ListPaintControlBase
             Dim ItemsTotalHeight As Integer = m_Items.Count * m_ItemHeight
             If ItemsTotalHeight > m_Height Then
                 m_ScrollBar.Visible = True
-                m_ItemWidth = Me.Width - m_ScrollBar.Width - 2I
+                m_ItemWidth = Me.Width - m_ScrollBar.Width - 2
                 m_ScrollBar.Maximum = ItemsTotalHeight - 1
                 m_ScrollBar.LargeChange = m_Height
                 Dim MaxValue As Integer = ItemsTotalHeight - m_Height
@@ -317,7 +317,7 @@ Partial Public MustInherit Class ListPaintControlBase
             Else
                 m_ScrollBar.Visible = False
                 m_ItemWidth = Me.Width - 1
-                m_ScrollBar.Value = 0I
+                m_ScrollBar.Value = 0
             End If
             ReSetVisibleItems()
         End If
@@ -329,13 +329,13 @@ Partial Public MustInherit Class ListPaintControlBase
         G.Clear(m_Renderer.ControlBackColor)
         G.FillRectangle(m_LeftGradientBrush, m_LeftGradientRect)
         G.FillRectangle(m_RightGradientBrush, m_RightGradientRect)
-        G.DrawLine(m_Renderer.ToolStripBorderPen, Me.Width - 1, 0I, Me.Width - 1, Me.Height)
+        G.DrawLine(m_Renderer.ToolStripBorderPen, Me.Width - 1, 0, Me.Width - 1, Me.Height)
         ' Each paint item skips itself when it lies outside the clip rectangle.
         For Each PI As PaintableItem In m_KnownItems.Keys
             m_KnownItems(PI).OnPaint(e)
         Next
         ' Drawn after the rows so a partly visible last row cannot cover the bottom border.
-        G.DrawLine(m_Renderer.MenuBorderPen, 0I, Me.Height - 1, Me.Width, Me.Height - 1)
+        G.DrawLine(m_Renderer.MenuBorderPen, 0, Me.Height - 1, Me.Width, Me.Height - 1)
     End Sub
 
     Protected Overrides Sub OnMouseWheel(ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -417,7 +417,7 @@ Partial Public MustInherit Class ListPaintControlBase
     Private Sub m_ScrollBar_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ScrollBar.VisibleChanged
         If m_ScrollBar.Visible Then
             ' The 2 px are for the right border and a gap beside the scrollbar.
-            m_ItemWidth = Me.Width - m_ScrollBar.Width - 2I
+            m_ItemWidth = Me.Width - m_ScrollBar.Width - 2
         Else
             m_ItemWidth = Me.Width - 1
         End If

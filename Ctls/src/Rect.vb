@@ -49,10 +49,10 @@ Public Class Rect
     ByVal OriginalWidth As Single, ByVal OriginalHeight As Single) As RectangleF
         ' Converting Single to Decimal throws OverflowException on NaN, infinity or values beyond
         ' Decimal range.
-        Dim OW As Decimal = CSng(OriginalWidth)
-        Dim OH As Decimal = CSng(OriginalHeight)
-        Dim DW As Decimal = CSng(DestinationWidth)
-        Dim DH As Decimal = CSng(DestinationHeight)
+        Dim OW As Decimal = CDec(OriginalWidth)
+        Dim OH As Decimal = CDec(OriginalHeight)
+        Dim DW As Decimal = CDec(DestinationWidth)
+        Dim DH As Decimal = CDec(DestinationHeight)
         Dim nx, ny As Decimal
 
         nx = (DW - OW) / 2D
@@ -66,10 +66,10 @@ Public Class Rect
 
     Public Shared Function GetMatchRect(ByVal DestinationWidth As Single, ByVal DestinationHeight As Single, _
     ByVal OriginalWidth As Single, ByVal OriginalHeight As Single) As RectangleF
-        Dim OW As Decimal = CSng(OriginalWidth)
-        Dim OH As Decimal = CSng(OriginalHeight)
-        Dim DW As Decimal = CSng(DestinationWidth)
-        Dim DH As Decimal = CSng(DestinationHeight)
+        Dim OW As Decimal = CDec(OriginalWidth)
+        Dim OH As Decimal = CDec(OriginalHeight)
+        Dim DW As Decimal = CDec(DestinationWidth)
+        Dim DH As Decimal = CDec(DestinationHeight)
         Dim aspect As Decimal
         If OW / OH > DW / DH Then
             aspect = DW / OW

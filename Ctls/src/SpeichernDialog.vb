@@ -94,7 +94,7 @@ Public Class SpeichernDialog
         Else
             If m_File.IsReadOnly Then
                 MessageBox.Show(m_Def.Txt_DieseDatei & " wurde schreibgeschützt geöffnet." & vbCrLf & _
-                    "Bitte speichern" & " Sie " & m_Def.Txt_sie & " unter einem anderen Namen.", _
+                    "Bitte speichern Sie " & m_Def.Txt_sie & " unter einem anderen Namen.", _
                     m_Def.AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 e.Cancel = True
             End If

@@ -58,7 +58,7 @@ Partial Public Class IconListControl
         m_Renderer.ControlHue = 0.4
 
         ' A small step is a quarter of a row.
-        Me.m_ScrollBar.SmallChange = 14
+        Me.m_ScrollBar.SmallChange = m_ItemHeight \ 4
         Me.Controls.Add(Me.m_ScrollBar)
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.DoubleBuffer Or ControlStyles.UserPaint, True)
 
