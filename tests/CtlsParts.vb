@@ -1,7 +1,7 @@
 Imports Ctls
 
 ''' <summary>
-''' The Ctls library as a caller uses it (J17): glass scroll bar, list control, preview, colour
+''' The Ctls library as a caller uses it: glass scroll bar, list control, preview, colour
 ''' wheel, undo manager and the colour helpers.
 ''' </summary>
 Public Class CtlsParts

@@ -2,12 +2,12 @@ Imports System.IO
 Imports IconCreator
 
 ''' <summary>
-''' One test for each of IconCreator's jobs (shared/JOBS.md), driven through its windows.
+''' One test for each of IconCreator's jobs, driven through its windows.
 ''' </summary>
 Public Class IconCreatorJobs
     Inherits WindowTest
 
-    <Fact> Public Sub J01_StartShowsANewIconOrTheImagesOfTheFile()
+    <Fact> Public Sub StartShowsANewIconOrTheImagesOfTheFile()
         Assert.Matches("^IconCreator - Icon\d+$", StartWindow().Text)
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Assert.Equal("IconCreator - t", Frm.Text)
@@ -15,7 +15,7 @@ Public Class IconCreatorJobs
         Assert.Equal("256 x 256 - XP Farben (PNG)", Frm.ToolStripStatusLabel1.Text)
     End Sub
 
-    <Fact> Public Sub J02_NeuOpensAWindowWithTheNextNumber()
+    <Fact> Public Sub NeuOpensAWindowWithTheNextNumber()
         Dim Frm As frm_IconCreator = StartWindow()
         Dim Number As Integer = CInt(Frm.Text.Substring("IconCreator - Icon".Length))
         Frm.NeuToolStripMenuItem.PerformClick()
@@ -36,7 +36,7 @@ Public Class IconCreatorJobs
         End Function
     End Class
 
-    <Fact> Public Sub J03_OeffnenReplacesTheEmptyWindowAndOffersAReadOnlyCopy()
+    <Fact> Public Sub OeffnenReplacesTheEmptyWindowAndOffersAReadOnlyCopy()
         Dim Empty As frm_IconCreator = StartWindow()
         Dim Ico As String = DataFile("t.ico")
         Answer("IconCreator Icon öffnen|Open|" & Ico)
@@ -57,7 +57,7 @@ Public Class IconCreatorJobs
         Assert.True(Dialog.ShowDialog_Erfolgreich)
     End Sub
 
-    <Fact> Public Sub J04_SpeichernWritesAnIcoThatReopensWithTheSameImages()
+    <Fact> Public Sub SpeichernWritesAnIcoThatReopensWithTheSameImages()
         Dim Frm As frm_IconCreator = StartWindow()
         FileOf(Frm).RunCreateAutoIcon(DataFile("pic.png"))
         Dim Target As String = Path.Combine(NewFolder(), "saved.ico")
@@ -74,7 +74,7 @@ Public Class IconCreatorJobs
         Assert.Equal(9, New IconDatei(Other).Images.Count)
     End Sub
 
-    <Fact> Public Sub J05_ClosingAChangedIconAsksAndBeendenClosesAll()
+    <Fact> Public Sub ClosingAChangedIconAsksAndBeendenClosesAll()
         Dim Ico As String = DataFile("t.ico")
         Dim Frm As frm_IconCreator = StartWindow(Ico, "/open/")
         FileOf(Frm).RunRemove()
@@ -94,7 +94,7 @@ Public Class IconCreatorJobs
         Assert.Equal(2, New IconDatei(Ico).Images.Count)
     End Sub
 
-    <Fact> Public Sub J06_NeuesBildProposesTheNextFormatAndMakesItFromTheImageOrAFile()
+    <Fact> Public Sub NeuesBildProposesTheNextFormatAndMakesItFromTheImageOrAFile()
         Settings.AktuellesBildAlsGrundlage = True
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         ' 256 PNG is selected and 48 x 48 at 32 bit exists, so 48 x 48 at 8 bit comes next.
@@ -113,7 +113,7 @@ Public Class IconCreatorJobs
         Assert.Equal("48 x 48 - XP Farben", Frm.ToolStripStatusLabel1.Text)
     End Sub
 
-    <Fact> Public Sub J07_BildLoeschenRemovesTheSelectedImage()
+    <Fact> Public Sub BildLoeschenRemovesTheSelectedImage()
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Frm.BildLöschenToolStripMenuItem.PerformClick()
         Assert.Equal({48, 16}, FileOf(Frm).Images.Select(Function(I) I.Width))
@@ -124,7 +124,7 @@ Public Class IconCreatorJobs
         Assert.False(Frm.BildLöschenToolStripMenuItem.Enabled)
     End Sub
 
-    <Fact> Public Sub J08_BildExportierenSavesTheSelectedImageAsPng()
+    <Fact> Public Sub BildExportierenSavesTheSelectedImageAsPng()
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Dim Target As String = Path.Combine(NewFolder(), "bild.png")
         Answer("Bild exportieren|Save|" & Target)
@@ -136,7 +136,7 @@ Public Class IconCreatorJobs
         End Using
     End Sub
 
-    <Fact> Public Sub J09_AutoIconMakesNineImagesTheRightWayUp()
+    <Fact> Public Sub AutoIconMakesNineImagesTheRightWayUp()
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Answer("Auto-Icon erstellen|Open|" & DataFile("pic.png"))
         Frm.AutoIconNeuToolStripMenuItem.PerformClick()
@@ -147,7 +147,7 @@ Public Class IconCreatorJobs
         Next
     End Sub
 
-    <Fact> Public Sub J10_UndoAndRedoButtonsFollowTheCommands()
+    <Fact> Public Sub UndoAndRedoButtonsFollowTheCommands()
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Frm.BildLöschenToolStripMenuItem.PerformClick()
         Assert.True(Frm.ToolStripButtonUndo.Enabled)
@@ -168,7 +168,7 @@ Public Class IconCreatorJobs
         Assert.Equal("Rückgängig Auto-Icon anlegen", Frm.ToolStripButtonUndo.Text)
     End Sub
 
-    <Fact> Public Sub J11_TheImageListSelectsScrollsAndPreviews()
+    <Fact> Public Sub TheImageListSelectsScrollsAndPreviews()
         Dim Frm As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Dim List As IconListControl = Frm.IconListControl1
         Raise(List, "OnKeyDown", New KeyEventArgs(Keys.Down))
@@ -192,7 +192,7 @@ Public Class IconCreatorJobs
         Assert.Equal(120, Bar.Value)
     End Sub
 
-    <Fact> Public Sub J12_TheColourWheelRecoloursAndIsRestoredAtTheNextStart()
+    <Fact> Public Sub TheColourWheelRecoloursAndIsRestoredAtTheNextStart()
         Dim Frm As frm_IconCreator = StartWindow()
         Frm.ToolStripButtonHintergrundfarbe.PerformClick()
         Dim Options As frm_Options = Application.OpenForms.OfType(Of frm_Options).Single
@@ -209,7 +209,7 @@ Public Class IconCreatorJobs
         Settings.GifBackColor = Color.Transparent
     End Sub
 
-    <Fact> Public Sub J13_FensterListsTheWindowsAndActivatesTheOneClicked()
+    <Fact> Public Sub FensterListsTheWindowsAndActivatesTheOneClicked()
         Dim First As frm_IconCreator = StartWindow()
         Dim Second As frm_IconCreator = StartWindow(DataFile("t.ico"), "/open/")
         Second.ToolStripDropDownButtonFenster.ShowDropDown()
@@ -222,7 +222,7 @@ Public Class IconCreatorJobs
         Assert.True(WaitFor(Function() Manager.OpenForms(0) Is First))
     End Sub
 
-    <Fact> Public Sub J15_ASecondStartOpensItsFileInTheRunningProgram()
+    <Fact> Public Sub ASecondStartOpensItsFileInTheRunningProgram()
         Dim App As Object = Global.IconCreator.My.MyProject.Application
         Dim Args As New ApplicationServices.StartupNextInstanceEventArgs(New ObjectModel.ReadOnlyCollection(Of String)({DataFile("t.ico"), "/open/"}), True)
         App.GetType().GetMethod("OnStartupNextInstance", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(App, {Args})

@@ -2,9 +2,9 @@ Imports System.IO
 Imports Microsoft.Win32
 
 ''' <summary>
-''' The file-type registration: DateiTypRegistrierer on its own (J16) and started by IconCreator
-''' (J14). Both write Mono's file-backed ClassesRoot; the registrar then waits in its message box,
-''' so each test ends it once the keys are read.
+''' The file-type registration: DateiTypRegistrierer on its own and started by IconCreator. Both
+''' write Mono's file-backed ClassesRoot; the registrar then waits in its message box, so each test
+''' ends it once the keys are read.
 ''' </summary>
 Public Class RegistrarJobs
     Private Shared ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
@@ -47,7 +47,7 @@ Public Class RegistrarJobs
         Process.Start(New ProcessStartInfo(Path.Combine(Folder, "DateiTypRegistrierer.exe"), Arguments) With {.UseShellExecute = False})
     End Sub
 
-    <Fact> Public Sub J14_RegisterFileTypeHandsTheRegistrarTheProgramsSettings()
+    <Fact> Public Sub RegisterFileTypeHandsTheRegistrarTheProgramsSettings()
         DeleteKeys("IconCreator", ".ico")
         Try
             Manager.RegisterFileType(Folder)
@@ -60,7 +60,7 @@ Public Class RegistrarJobs
         End Try
     End Sub
 
-    <Fact> Public Sub J16_TheRegistrarWritesItsSevenSettingsAndNothingForAWrongCount()
+    <Fact> Public Sub TheRegistrarWritesItsSevenSettingsAndNothingForAWrongCount()
         Dim Name As String = "IcTest" & Guid.NewGuid.ToString("N")
         ' A program folder with a space stays one argument.
         Dim Dir As String = Path.Combine(Folder, "Mein Ordner")
