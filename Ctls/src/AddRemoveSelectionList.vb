@@ -58,13 +58,13 @@ Public MustInherit Class AddRemoveSelectionList(Of T)
   End Sub
 
   Public Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of T))
-    Dim T2 As New List(Of T)
-    T2.AddRange(collection)
-    MyBase.AddRange(T2)
+    Dim NewItems As New List(Of T)
+    NewItems.AddRange(collection)
+    MyBase.AddRange(NewItems)
     ' The first item of the collection is selected. An empty collection keeps the selection and
     ' raises nothing.
-    If T2.Count > 0 Then
-      m_SelectedItem = T2(0)
+    If NewItems.Count > 0 Then
+      m_SelectedItem = NewItems(0)
       RaiseEvent Changed()
     End If
   End Sub
@@ -82,11 +82,11 @@ Public MustInherit Class AddRemoveSelectionList(Of T)
   End Sub
 
   Public Sub InsertRange(ByVal index As Integer, ByVal collection As System.Collections.Generic.IEnumerable(Of T))
-    Dim T2 As New List(Of T)
-    T2.AddRange(collection)
-    MyBase.InsertRange(index, T2)
-    If T2.Count > 0 Then
-      m_SelectedItem = T2(0)
+    Dim NewItems As New List(Of T)
+    NewItems.AddRange(collection)
+    MyBase.InsertRange(index, NewItems)
+    If NewItems.Count > 0 Then
+      m_SelectedItem = NewItems(0)
       RaiseEvent Changed()
     End If
   End Sub

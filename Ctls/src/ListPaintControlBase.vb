@@ -201,9 +201,9 @@ Partial Public MustInherit Class ListPaintControlBase
             For Each PI As PaintableItem In m_VisibleItems
                 If m_KnownItems.ContainsKey(PI) = False Then
                     ' A new paint item takes its Selected state from the list's current selection.
-                    Dim NewI As PaintItem = PI.CreatePaintItem(m_Items.SelectedItem Is PI)
-                    NewI.Control = Me
-                    m_KnownItems.Add(PI, NewI)
+                    Dim NewItem As PaintItem = PI.CreatePaintItem(m_Items.SelectedItem Is PI)
+                    NewItem.Control = Me
+                    m_KnownItems.Add(PI, NewItem)
                 End If
             Next
             For Each PI As PaintableItem In KnownItemsToRemove

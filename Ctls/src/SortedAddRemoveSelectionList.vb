@@ -23,14 +23,14 @@ Public MustInherit Class SortedAddRemoveSelectionList(Of T)
   End Sub
 
   Public Overloads Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of T))
-    Dim T2 As New List(Of T)
-    T2.AddRange(collection)
+    Dim NewItems As New List(Of T)
+    NewItems.AddRange(collection)
     ' Sorting the copy makes the selected item the lowest new item by the comparer.
-    T2.Sort(m_Comparer)
-    MyBase.AddRange(T2)
+    NewItems.Sort(m_Comparer)
+    MyBase.AddRange(NewItems)
     Sort(m_Comparer)
-    If T2.Count > 0 Then
-      m_SelectedItem = T2(0)
+    If NewItems.Count > 0 Then
+      m_SelectedItem = NewItems(0)
       OnChanged()
     End If
   End Sub

@@ -284,28 +284,28 @@ Public Class BitmapImage
             Return ColorIndizes(SCol)
         End If
 
-        Dim MCol As Color = Nothing
-        Dim Min As Integer = Integer.MaxValue
+        Dim NearestColor As Color = Nothing
+        Dim MinDistance As Integer = Integer.MaxValue
         For Each Col As Color In m_Colors
             Dim rD As Integer = CInt(Col.R) - SCol.R
             Dim gD As Integer = CInt(Col.G) - SCol.G
             Dim bD As Integer = CInt(Col.B) - SCol.B
 
-            Dim mD As Integer = rD * rD + gD * gD + bD * bD
-            If mD < Min Then
-                MCol = Col
-                Min = mD
+            Dim Distance As Integer = rD * rD + gD * gD + bD * bD
+            If Distance < MinDistance Then
+                NearestColor = Col
+                MinDistance = Distance
 
                 ' An exact match cannot be beaten, so the search stops here.
-                If 0 = mD Then
-                    Dim res As Byte = ColorIndizes(MCol)
+                If 0 = Distance Then
+                    Dim res As Byte = ColorIndizes(NearestColor)
                     ColorIndizes.Add(SCol, res)
                     Return res
                 End If
             End If
         Next
 
-        Dim result As Byte = ColorIndizes(MCol)
+        Dim result As Byte = ColorIndizes(NearestColor)
         ColorIndizes.Add(SCol, result)
 
         Return result

@@ -37,18 +37,18 @@ Public Class IconDirectory
     End Property
 
     Public Sub New(ByVal Reader As System.IO.BinaryReader)
-        Dim Hilf As Byte() = New Byte(15) {}
+        Dim Bytes As Byte() = New Byte(15) {}
         ' Read can return fewer than 16 bytes at the end of the stream, and the missing bytes then
         ' stay zero.
-        Reader.Read(Hilf, 0, 16)
-        m_Width = Hilf(0)
-        m_Height = Hilf(1)
-        m_ColorCount = Hilf(2)
-        m_Reserved = Hilf(3)
-        m_Planes = BitConverter.ToUInt16(Hilf, 4)
-        m_BitCount = BitConverter.ToUInt16(Hilf, 6)
-        m_BytesInRes = BitConverter.ToUInt32(Hilf, 8)
-        m_ImageOffset = BitConverter.ToUInt32(Hilf, 12)
+        Reader.Read(Bytes, 0, 16)
+        m_Width = Bytes(0)
+        m_Height = Bytes(1)
+        m_ColorCount = Bytes(2)
+        m_Reserved = Bytes(3)
+        m_Planes = BitConverter.ToUInt16(Bytes, 4)
+        m_BitCount = BitConverter.ToUInt16(Bytes, 6)
+        m_BytesInRes = BitConverter.ToUInt32(Bytes, 8)
+        m_ImageOffset = BitConverter.ToUInt32(Bytes, 12)
     End Sub
 
     Public Sub New(ByVal ImageWidth As Integer, ByVal ImageHeight As Integer, ByVal ColorCount As Integer, ByVal BitmapdataSize As Integer, ByVal BitmapDataPosition As Integer, ByVal Bitcount As Integer)

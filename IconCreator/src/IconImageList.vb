@@ -22,15 +22,15 @@ Public Class IconImageList
 
 
     Public Overloads Sub AddRange(ByVal collection As IEnumerable(Of IconImage))
-        Dim Hilf As New List(Of IconImage)
-        Hilf.AddRange(collection)
+        Dim NewItems As New List(Of IconImage)
+        NewItems.AddRange(collection)
         ' The copy is sorted on its own so that the first new item in sort order becomes selected.
         ' An empty collection changes nothing and raises no event.
-        Hilf.Sort(m_Comparer)
-        MyBase.AddRange(Hilf)
+        NewItems.Sort(m_Comparer)
+        MyBase.AddRange(NewItems)
         MyBase.Sort(m_Comparer)
-        If Hilf.Count > 0 Then
-            m_SelectedItem = Hilf.Item(0)
+        If NewItems.Count > 0 Then
+            m_SelectedItem = NewItems.Item(0)
             RaiseEvent Changed()
         End If
     End Sub

@@ -187,14 +187,14 @@ Public Class frm_IconCreator
         ' If the format is not found or is the last entry, the scan from the top below decides.
         If index > -1 AndAlso index < m_PreferredFormats.Count - 1 Then
             For i As Integer = index + 1 To m_PreferredFormats.Count - 1
-                Dim ok As Boolean = False
+                Dim Exists As Boolean = False
                 For Each image As IconImage In Images
                     If image.CompareTo(m_PreferredFormats(i)) = 0 Then
-                        ok = True
+                        Exists = True
                         Exit For
                     End If
                 Next
-                If Not ok Then
+                If Not Exists Then
                     Return m_PreferredFormats(i)
                 End If
             Next
@@ -202,14 +202,14 @@ Public Class frm_IconCreator
 
         ' This proposes the best format that no image has yet.
         For Each FormatItem As IconImageFormat In m_PreferredFormats
-            Dim ok As Boolean = False
+            Dim Exists As Boolean = False
             For Each image As IconImage In Images
                 If image.CompareTo(FormatItem) = 0 Then
-                    ok = True
+                    Exists = True
                     Exit For
                 End If
             Next
-            If Not ok Then
+            If Not Exists Then
                 Return FormatItem
             End If
         Next
