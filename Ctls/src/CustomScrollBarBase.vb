@@ -308,12 +308,12 @@ Public MustInherit Class CustomScrollBarBase
             m_AreaLargeScrollTop.Length = 0
             m_AreaLargeScrollBottom.Length = 0
         Else
-            Dim iRange As Single = m_Maximum - m_Minimum + 1
+            Dim fRange As Single = m_Maximum - m_Minimum + 1
             ' The thumb length is LargeChange as a share of the range, times the track, but at
             ' least MinButtonScrollLength. For example, range 0..99 (100 values), LargeChange 10
             ' and a 200 px track give 20 px; LargeChange 1 would give 2 px, which is raised to the
             ' minimum.
-            Dim ScrollButtonLength As Int32 = CInt(Math.Max(Math.Round(CType(m_LargeChange / iRange * (m_AreaBackground.Length - m_AreaButtonTop.Length - m_AreaButtonBottom.Length), Double)), CType(m_Painter.MinButtonScrollLength, Double)))
+            Dim ScrollButtonLength As Int32 = CInt(Math.Max(Math.Round(CType(m_LargeChange / fRange * (m_AreaBackground.Length - m_AreaButtonTop.Length - m_AreaButtonBottom.Length), Double)), CType(m_Painter.MinButtonScrollLength, Double)))
 
             ' The highest value reachable by scrolling is Maximum - LargeChange + 1, e.g. 90 for
             ' 0..99 with LargeChange 10. Larger values are capped so the thumb stays inside the
@@ -589,13 +589,13 @@ Public MustInherit Class CustomScrollBarBase
 
                 ' Inverse of the mapping in GetScrollButton. For example, 90 scrollable values
                 ' over 180 free pixels put a thumb 90 px into the track at Minimum + 45.
-                Dim iDifference As Single = CSng(m_Maximum - m_LargeChange + 1) - m_Minimum
-                Dim iLength As Single = m_AreaBackground.Length - m_AreaButtonBottom.Length - m_AreaButtonScroll.Length - m_AreaButtonTop.Length
+                Dim fDifference As Single = CSng(m_Maximum - m_LargeChange + 1) - m_Minimum
+                Dim fLength As Single = m_AreaBackground.Length - m_AreaButtonBottom.Length - m_AreaButtonScroll.Length - m_AreaButtonTop.Length
                 Dim iNewValue As Int32
                 ' If there are no free pixels, every position maps to Minimum.
-                If iLength <> 0 Then
-                    Dim iPart As Single = iPosition - m_AreaButtonTop.Length
-                    iNewValue = CInt(Math.Round(iDifference * iPart / iLength) + m_Minimum)
+                If fLength <> 0 Then
+                    Dim fPart As Single = iPosition - m_AreaButtonTop.Length
+                    iNewValue = CInt(Math.Round(fDifference * fPart / fLength) + m_Minimum)
                 Else
                     iNewValue = m_Minimum
                 End If

@@ -258,15 +258,15 @@ Partial Public MustInherit Class GlassButtonPainter
                                     ByVal WhiteCol As Color, _
                                     ByVal DarkCol As Color, _
                                     ByVal ButtonCol As Color) As PathGradientBrush
-        Dim Recty As RectangleF
+        Dim GrownRect As RectangleF
         Dim ClPath As GraphicsPath
         Dim Brush As PathGradientBrush
         Dim Colors() As Color
 
         ' The rectangle grows one pixel left and up while keeping its right and bottom edges.
-        Recty = New RectangleF(Rect.X - 1, Rect.Y - 1, Rect.Width + 1, Rect.Height + 1)
+        GrownRect = New RectangleF(Rect.X - 1, Rect.Y - 1, Rect.Width + 1, Rect.Height + 1)
         ClPath = New GraphicsPath
-        ClPath.AddRectangle(Recty)
+        ClPath.AddRectangle(GrownRect)
         ClPath.CloseAllFigures()
 
         Brush = New PathGradientBrush(ClPath)
@@ -283,28 +283,28 @@ Partial Public MustInherit Class GlassButtonPainter
                 Colors(1) = WhiteCol
                 Colors(2) = ButtonCol
                 Colors(3) = WhiteCol
-                Brush.CenterPoint = New PointF(Recty.Right, Recty.Bottom)
+                Brush.CenterPoint = New PointF(GrownRect.Right, GrownRect.Bottom)
 
             Case Corners.RightTop
                 Colors(0) = WhiteCol
                 Colors(1) = WhiteCol
                 Colors(2) = DarkCol
                 Colors(3) = ButtonCol
-                Brush.CenterPoint = New PointF(Recty.Left + 1, Recty.Bottom)
+                Brush.CenterPoint = New PointF(GrownRect.Left + 1, GrownRect.Bottom)
 
             Case Corners.RightBottom
                 Colors(0) = ButtonCol
                 Colors(1) = DarkCol
                 Colors(2) = DarkCol
                 Colors(3) = DarkCol
-                Brush.CenterPoint = New PointF(Recty.Left + 1, Recty.Top + 1)
+                Brush.CenterPoint = New PointF(GrownRect.Left + 1, GrownRect.Top + 1)
 
             Case Corners.LeftBottom
                 Colors(0) = WhiteCol
                 Colors(1) = ButtonCol
                 Colors(2) = DarkCol
                 Colors(3) = WhiteCol
-                Brush.CenterPoint = New PointF(Recty.Right, Recty.Top + 1)
+                Brush.CenterPoint = New PointF(GrownRect.Right, GrownRect.Top + 1)
         End Select
         Brush.SurroundColors = Colors
 
