@@ -264,7 +264,7 @@ Partial Public Class ColorWheelProfessionalTableControl
     ''' </summary>
     Private Sub MoveMarkerToPosition(ByVal Position As Point)
         Hue = (Position.X - 20) / 128
-        StretchFactor = CDec(Position.Y - 10 - 64) / 64D
+        StretchFactor = (Position.Y - 10 - 64) / 64D
         RaiseEvent Changed()
     End Sub
 

@@ -111,9 +111,9 @@ Public Class ColorIndexer
         Dim NearestColor As Color = Nothing
         Dim MinDistance As Integer = Integer.MaxValue
         For Each Col As System.Drawing.Color In PaletteColors
-            Dim dR As Integer = (CInt(Col.R) - CInt(SCol.R))
-            Dim dG As Integer = (CInt(Col.G) - CInt(SCol.G))
-            Dim dB As Integer = (CInt(Col.B) - CInt(SCol.B))
+            Dim dR As Integer = CInt(Col.R) - SCol.R
+            Dim dG As Integer = CInt(Col.G) - SCol.G
+            Dim dB As Integer = CInt(Col.B) - SCol.B
             Dim Distance As Integer = (dR * dR + dG * dG + dB * dB)
             If Distance < MinDistance Then
                 NearestColor = Col

@@ -80,8 +80,8 @@ Public Class IconDatei
             Next
             'imagedata
             For i As Integer = 0 To cnt - 1
-                Dim resSize As Long = CLng(dirs(i).BytesInRes)
-                Dim resOffset As Long = CLng(dirs(i).ImageOffset)
+                Dim resSize As Long = dirs(i).BytesInRes
+                Dim resOffset As Long = dirs(i).ImageOffset
                 ' Each entry's data range must lie inside the file. A zero size is rejected, which
                 ' also keeps datas(i)(0) below in range.
                 If resSize <= 0 OrElse resOffset < 0 OrElse resOffset + resSize > fs.Length Then
