@@ -10,7 +10,7 @@ Public Class IconImageList
     Public Event SelectedItemChanged()
 
     Private m_SelectedItem As IconImage = Nothing
-    Private m_Comparer As New IconImageInfoComparer
+    Private m_Comparer As New IconImageComparer
 
     Public Overloads Sub Add(ByVal item As IconImage)
         MyBase.Add(item)
@@ -111,7 +111,7 @@ Public Class IconImageList
         End Set
     End Property
 
-    Private Class IconImageInfoComparer
+    Private Class IconImageComparer
         Implements IComparer(Of IconImage)
 
         Public Function Compare(ByVal x As IconImage, ByVal y As IconImage) As Integer Implements IComparer(Of IconImage).Compare
