@@ -30,7 +30,7 @@ Public Class IconDatei
         If Pfad <> "" Then
             Dim icons As List(Of IconImage) = GetImages(Pfad)
             m_Images.AddRange(icons.ToArray)
-            m_Images.Sort(New IconImageComparer)
+            m_Images.Sort(New IconImageList.IconImageComparer)
         End If
     End Sub
 
@@ -127,7 +127,7 @@ Public Class IconDatei
     Public Overrides Function Speichern(ByVal Pfad As String) As Boolean
         ' Sorting before writing fixes the order that the directory offsets in SaveImages are
         ' computed in.
-        m_Images.Sort(New IconImageComparer)
+        m_Images.Sort(New IconImageList.IconImageComparer)
 
         SaveImages(Pfad, m_Images)
 
@@ -295,12 +295,4 @@ Public Class IconDatei
         Dim cmd As New CreateAutoIconCommand(Me, Path)
         m_UndoManager.Push(cmd)
     End Sub
-
-    Private Class IconImageComparer
-        Implements IComparer(Of IconImage)
-
-        Public Function Compare(ByVal x As IconImage, ByVal y As IconImage) As Integer Implements System.Collections.Generic.IComparer(Of IconImage).Compare
-            Return x.CompareTo(y)
-        End Function
-    End Class
 End Class

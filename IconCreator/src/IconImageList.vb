@@ -111,7 +111,7 @@ Public Class IconImageList
         End Set
     End Property
 
-    Private Class IconImageComparer
+    Friend Class IconImageComparer
         Implements IComparer(Of IconImage)
 
         Public Function Compare(ByVal x As IconImage, ByVal y As IconImage) As Integer Implements IComparer(Of IconImage).Compare
